@@ -42,8 +42,8 @@ Public Class CLS_Banco
         For i As Integer = 0 To 16
             Sum += CInt(Val(LastDigitsMultiplication(i)))
         Next
-        ' The result is always between 0 and 9 and is compared as is against the 18th character.
-        Return Sum Mod 10
+        ' The check digit is (10 - Sum Mod 10) Mod 10, always between 0 and 9.
+        Return (10 - Sum Mod 10) Mod 10
     End Function
 
     ''' <summary>

@@ -1,0 +1,28 @@
+#!/usr/bin/env bash
+# Builds the library, its stand-ins and the tests, starts the local servers the tests use, runs
+# the tests under Mono (dialogs under Xvfb) and ends with the line "N passed, N failed".
+set -u
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+work=$(mktemp -d /tmp/lorvavex-tests.XXXXXX)
+export LORVAVEX_TEST_WORK="$work"
+export MONO_EVENTLOG_TYPE="local:$work/eventlog"
+pids=()
+cleanup() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null; done; }
+trap cleanup EXIT
+
+dotnet build tests/LORVAVEX.EVRERA.Tests.vbproj -nologo -v:q -clp:ErrorsOnly >"$work/build.log" 2>&1 || { cat "$work/build.log"; echo "0 passed, 1 failed"; exit 1; }
+
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/LORVAVEX.EVRERA.Tests.dll \
+    -parallel none -noappdomain -xml "$work/results.xml" "$@"
+python3 - "$work/results.xml" <<'PY'
+import sys, xml.etree.ElementTree as ET
+try:
+    a = ET.parse(sys.argv[1]).getroot().find('assembly')
+    p, f, s = int(a.get('passed')), int(a.get('failed')) + int(a.get('errors', 0)), int(a.get('skipped'))
+except Exception:
+    p, f, s = 0, 1, 0
+print(f"{p} passed, {f} failed" + (f", {s} skipped" if s else ""))
+sys.exit(1 if f else 0)
+PY
