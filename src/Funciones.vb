@@ -3,4 +3,29 @@
 ''' </summary>
 Public Module Funciones
 
+    ''' <summary>
+    ''' Gives the folder path with a trailing separator, so a file name can be appended to it. A
+    ''' path that already ends with one (either slash), and an empty path, are given back as they are.
+    ''' </summary>
+    Public Function mod_path_(ByVal path As String) As String
+        If String.IsNullOrEmpty(path) OrElse path.EndsWith("\") OrElse path.EndsWith("/") Then Return path
+        Return path & IO.Path.DirectorySeparatorChar
+    End Function
+
+    ''' <summary>
+    ''' True when the text (leading and trailing blanks aside) is Base64: a whole number of 4-character
+    ''' groups that Convert.FromBase64String accepts. Plain XML is not.
+    ''' </summary>
+    Public Function IsBase64String(ByVal s As String) As Boolean
+        If String.IsNullOrWhiteSpace(s) Then Return False
+        s = s.Trim()
+        If s.Length Mod 4 <> 0 Then Return False
+        Try
+            Convert.FromBase64String(s)
+            Return True
+        Catch ex As FormatException
+            Return False
+        End Try
+    End Function
+
 End Module

@@ -325,7 +325,7 @@ Namespace BusinessLayer
 		End Sub
 
 
-		Public Function Copy() As CLS_Config99
+		Public Function Copy() As CLS_ConfigCorp
 			Return CLS_Reflection.CopyPropertyValues(Me)
 		End Function
 
