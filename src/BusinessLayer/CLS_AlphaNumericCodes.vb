@@ -27,7 +27,7 @@ Namespace BusinessLayer
                 IntCode = IntCode + 1
 
                 ' The position becomes "0" and the carry moves left, e.g. "000Z" gives "0010".
-                If IntCode >= 35 Then
+                If IntCode >= 36 Then
 
                     If Not ix = 0 Then
 

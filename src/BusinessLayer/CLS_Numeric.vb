@@ -112,7 +112,7 @@ Public Class CLS_Numeric
                 Case Is < 1000000000000
                     ' From here on, the quotient and remainder are computed through Double
                     ' division and Int, then converted back with CLng.
-                    Num2Text = Num2Text(CLng(Int(value / 1000000))) & " millones "
+                    Num2Text = Num2Text(CLng(Int(value / 1000000))) & " millones"
                     If (value - Int(value / 1000000) * 1000000) Then
                         Num2Text = Num2Text & " " & Num2Text(CLng(value - Int(value / 1000000) * 1000000))
                     End If

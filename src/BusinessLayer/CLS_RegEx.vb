@@ -92,7 +92,7 @@ Public Class CLS_RegEx
         Try
             ' Like the RFC checks, this treats an empty or null name as valid.
             If Not String.IsNullOrEmpty(FileName) Then
-                Dim Pattern As String = "^[^\\/:*?""<>|]{1,}"
+                Dim Pattern As String = "^[^\\/:*?""<>|]{1,}$"
                 If Not System.Text.RegularExpressions.Regex.Match(FileName.Trim, Pattern).Success Then Return False
             End If
             Return True
@@ -115,7 +115,7 @@ Public Class CLS_RegEx
     ''' <remarks>
     ''' Funcion que suele estar en foros como un elemento muy util
     ''' </remarks>
-    Public Shared Function CleanDiacritics(ByVal Value As String, Optional ByVal Regex As String = "[&^_@|a-zA-Z0-9 ,./-]") As String
+    Public Shared Function CleanDiacritics(ByVal Value As String, Optional ByVal Regex As String = "[^&_@|a-zA-Z0-9 ,./-]") As String
 
         Try
             If Not String.IsNullOrEmpty(Value) Then

@@ -76,6 +76,7 @@ Namespace BusinessLayer
                 ' Catch.
                 doc.LoadXml(XMLString.Trim())
                 doc.Save(FullFileName)
+                Return True
             Catch ex As Exception
                 Dim msg As String = String.Format("Se produjo un error al intentar guardar el archivo. ({0})", ex.Message)
                 Console.WriteLine(msg)

@@ -86,7 +86,9 @@ Namespace BusinessLayer
                 ' Only the first entry is extracted and the rest are ignored. An empty archive
                 ' extracts nothing but still returns TargetXMLFile.
                 For Each e As ZipEntry In zip
-                    e.Extract(TargetXMLFile, ExtractExistingFileAction.OverwriteSilently)
+                    Using target As FileStream = File.Create(TargetXMLFile)
+                        e.Extract(target)
+                    End Using
                     Exit For
                 Next
             End Using
