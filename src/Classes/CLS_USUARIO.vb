@@ -5,5 +5,10 @@ Namespace Classes
     ''' </summary>
     Public Class CLS_USUARIO
 
+        ''' <summary>
+        ''' The user's login name (CLS_PERMISOS reads the permissions of GLOBAL.gUsuario by it).
+        ''' </summary>
+        Public Property Login As String
+
     End Class
 End Namespace
