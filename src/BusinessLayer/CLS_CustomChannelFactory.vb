@@ -7,6 +7,9 @@ Public Class CLS_CustomChannelFactory(Of T)
     Inherits System.ServiceModel.ChannelFactory(Of T)
 
     Private ReadOnly m_ConfigurationPath As String
+    ' Mono's ChannelFactory(Of T)(Type) constructor already calls CreateDescription, before the path
+    ' is set; that early call gets the plain contract description.
+    Private m_PathSet As Boolean
 
     Public Sub New(ByVal configurationPath As String)
         MyBase.New(GetType(T))
@@ -14,20 +17,25 @@ Public Class CLS_CustomChannelFactory(Of T)
         ' The path must be set before InitializeEndpoint, because InitializeEndpoint calls the
         ' CreateDescription override, which reads it.
         Me.m_ConfigurationPath = configurationPath
-        MyBase.InitializeEndpoint(DirectCast(Nothing, String), DirectCast(Nothing, System.ServiceModel.EndpointAddress))
+        Me.m_PathSet = True
+        ' Mono's InitializeEndpoint(String, EndpointAddress) overwrites the address with the one
+        ' given, even Nothing; this overload keeps the description as CreateDescription made it.
+        MyBase.InitializeEndpoint(Me.CreateDescription())
     End Sub
 
     Public Sub New()
         MyBase.New(GetType(T))
 
-        ' The calling assembly's file location with "config" appended directly.
-        Me.m_ConfigurationPath = (System.Reflection.Assembly.GetCallingAssembly.Location + "config")
-        MyBase.InitializeEndpoint(DirectCast(Nothing, String), DirectCast(Nothing, System.ServiceModel.EndpointAddress))
+        ' The calling assembly's file location with ".config" appended (X.dll.config).
+        Me.m_ConfigurationPath = (System.Reflection.Assembly.GetCallingAssembly.Location + ".config")
+        Me.m_PathSet = True
+        MyBase.InitializeEndpoint(Me.CreateDescription())
     End Sub
 
     Protected Overrides Function CreateDescription() As System.ServiceModel.Description.ServiceEndpoint
         ' A missing path and a missing file both raise FileNotFoundException before any
         ' configuration is read.
+        If Not Me.m_PathSet Then Return MyBase.CreateDescription
         If String.IsNullOrWhiteSpace(Me.m_ConfigurationPath) Then
             Throw New System.IO.FileNotFoundException("Configuration file path is empty.")
         End If
