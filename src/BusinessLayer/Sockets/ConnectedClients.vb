@@ -122,7 +122,7 @@ Namespace BusinessLayer.Sockets
                     If _ConnectedClientList IsNot Nothing AndAlso _ConnectedClientList.Count > 0 Then
                         ' The name is trimmed and compared ignoring case. When several clients
                         ' share a name, the first one added wins.
-                        Return _ConnectedClientList.Find(Function(v) Not String.IsNullOrWhiteSpace(client_name) AndAlso v.Name.Trim().Equals(client_name.Trim(), StringComparison.OrdinalIgnoreCase))
+                        Return _ConnectedClientList.Find(Function(v) Not String.IsNullOrWhiteSpace(v.Name) AndAlso v.Name.Trim().Equals(client_name.Trim(), StringComparison.OrdinalIgnoreCase))
                     End If
                 End SyncLock
             End If

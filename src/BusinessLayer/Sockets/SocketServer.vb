@@ -49,7 +49,7 @@ Public Class SocketServer
             If data.Contains("{ClientInfo}") Then
                 SetClientInformation(e, data)
             ElseIf data.Contains("{Response}") Then
-                Dim response = TryCast(LORVAVEX.EVRERA.Classes.CLS_Json.DeserializeObject(data, GetType(Response)), Response)
+                Dim response = TryCast(LORVAVEX.EVRERA.BusinessLayer.CLS_Json.DeserializeObject(data, GetType(Response)), Response)
                 If response IsNot Nothing Then
                     ' A response whose RequestId matches a pending request is handed to the
                     ' waiting SendRequest. Otherwise it is raised through OnResponse. A response
@@ -64,7 +64,7 @@ Public Class SocketServer
                     End If
                 End If
             ElseIf data.Contains("{Request}") Then
-                Dim request = TryCast(LORVAVEX.EVRERA.Classes.CLS_Json.DeserializeObject(data, GetType(Request)), Request)
+                Dim request = TryCast(LORVAVEX.EVRERA.BusinessLayer.CLS_Json.DeserializeObject(data, GetType(Request)), Request)
                 If request IsNot Nothing Then
                     OnRequest(e, request)
                 End If
@@ -106,7 +106,7 @@ Public Class SocketServer
 
     Private Sub SetClientInformation(e As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient, data As String)
         Try
-            Dim clientinfo = TryCast(LORVAVEX.EVRERA.Classes.CLS_Json.DeserializeObject(data, GetType(ClientInfo)), ClientInfo)
+            Dim clientinfo = TryCast(LORVAVEX.EVRERA.BusinessLayer.CLS_Json.DeserializeObject(data, GetType(ClientInfo)), ClientInfo)
             If e IsNot Nothing AndAlso clientinfo IsNot Nothing Then
                 e.Id = clientinfo.Id
                 e.Module = clientinfo.Module
