@@ -13,6 +13,13 @@ trap cleanup EXIT
 
 dotnet build tests/LORVAVEX.EVRERA.Tests.vbproj -nologo -v:q -clp:ErrorsOnly >"$work/build.log" 2>&1 || { cat "$work/build.log"; echo "0 passed, 1 failed"; exit 1; }
 
+# SQL Server stand-in (stubs/SqlServer) on a free port; its databases are SQLite files under $work/sql
+mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe 0 "$work/sql" >"$work/sqlserver.log" 2>&1 &
+pids+=($!)
+for _ in $(seq 100); do grep -q '^listening' "$work/sqlserver.log" && break; sleep 0.1; done
+export LORVAVEX_SQL_PORT=$(sed -n 's/^listening on 127.0.0.1,//p' "$work/sqlserver.log")
+export LORVAVEX_SQL_SERVER="127.0.0.1,$LORVAVEX_SQL_PORT"
+
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/LORVAVEX.EVRERA.Tests.dll \
     -parallel none -noappdomain -xml "$work/results.xml" "$@"
