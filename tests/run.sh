@@ -20,6 +20,31 @@ for _ in $(seq 100); do grep -q '^listening' "$work/sqlserver.log" && break; sle
 export LORVAVEX_SQL_PORT=$(sed -n 's/^listening on 127.0.0.1,//p' "$work/sqlserver.log")
 export LORVAVEX_SQL_SERVER="127.0.0.1,$LORVAVEX_SQL_PORT"
 
+# LDAP server (Debian's slapd) for CLS_ActiveDirectory.CheckConnection, on a free 127.0.0.1 port.
+ldap="$work/ldap"; mkdir -p "$ldap/db"
+ldap_port=$(python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])')
+cat >"$ldap/slapd.conf" <<CONF
+include /etc/ldap/schema/core.schema
+include /etc/ldap/schema/cosine.schema
+include /etc/ldap/schema/inetorgperson.schema
+pidfile $ldap/slapd.pid
+modulepath /usr/lib/ldap
+moduleload back_mdb
+defaultsearchbase "dc=lorvavex,dc=test"
+database mdb
+suffix "dc=lorvavex,dc=test"
+rootdn "cn=admin,dc=lorvavex,dc=test"
+rootpw lorvavex-ldap
+directory $ldap/db
+CONF
+printf 'dn: dc=lorvavex,dc=test\nobjectClass: dcObject\nobjectClass: organization\ndc: lorvavex\no: LORVAVEX\n' \
+    | slapadd -q -f "$ldap/slapd.conf" >"$ldap/log" 2>&1
+slapd -d 0 -f "$ldap/slapd.conf" -h "ldap://127.0.0.1:$ldap_port/" >>"$ldap/log" 2>&1 &
+pids+=($!)
+for _ in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$ldap_port") 2>/dev/null && break; sleep 0.1; done
+export LORVAVEX_LDAP_SERVER="127.0.0.1:$ldap_port" LORVAVEX_LDAP_USER="cn=admin,dc=lorvavex,dc=test" \
+    LORVAVEX_LDAP_PASSWORD="lorvavex-ldap"
+
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/LORVAVEX.EVRERA.Tests.dll \
     -parallel none -noappdomain -xml "$work/results.xml" "$@"
