@@ -45,6 +45,24 @@ for _ in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$ldap_port") 2>/dev/null && 
 export LORVAVEX_LDAP_SERVER="127.0.0.1:$ldap_port" LORVAVEX_LDAP_USER="cn=admin,dc=lorvavex,dc=test" \
     LORVAVEX_LDAP_PASSWORD="lorvavex-ldap"
 
+# E-mail, FTP and SendGrid: Debian's SMTP sink (a maildir) and FTP server, the local SendGrid API
+# stand-in, and the Outlook stand-in's outbox folder; each server on a free 127.0.0.1 port.
+freeport() { python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1", 0)); print(s.getsockname()[1])'; }
+export LORVAVEX_SMTP_PORT=$(freeport) LORVAVEX_SMTP_MAILDIR="$work/maildir"
+/usr/bin/python3 -m aiosmtpd -n -l "127.0.0.1:$LORVAVEX_SMTP_PORT" -c aiosmtpd.handlers.Mailbox "$LORVAVEX_SMTP_MAILDIR" >"$work/smtp.log" 2>&1 & pids+=($!)
+export LORVAVEX_FTP_PORT=$(freeport) LORVAVEX_FTP_ROOT="$work/ftp" LORVAVEX_FTP_USER=tester LORVAVEX_FTP_PASS=$RANDOM$RANDOM
+mkdir -p "$LORVAVEX_FTP_ROOT"
+/usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p "$LORVAVEX_FTP_PORT" -w -d "$LORVAVEX_FTP_ROOT" -u "$LORVAVEX_FTP_USER" -P "$LORVAVEX_FTP_PASS" >"$work/ftp.log" 2>&1 & pids+=($!)
+sgport=$(freeport); export SENDGRID_HOST="http://127.0.0.1:$sgport" LORVAVEX_SENDGRID_FOLDER="$work/sendgrid" OUTLOOK_OUTBOX="$work/outbox"
+mono stubs/SendGridManager/Api/bin/Debug/net48/SendGridApi.exe "$sgport" "$LORVAVEX_SENDGRID_FOLDER" >"$work/sendgrid.log" 2>&1 & pids+=($!)
+python3 - "$LORVAVEX_SMTP_PORT" "$LORVAVEX_FTP_PORT" "$sgport" <<'PY'
+import socket, sys, time
+for p in sys.argv[1:]:
+    for _ in range(100):
+        try: socket.create_connection(("127.0.0.1", int(p)), 1).close(); break
+        except OSError: time.sleep(0.1)
+PY
+
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/LORVAVEX.EVRERA.Tests.dll \
     -parallel none -noappdomain -xml "$work/results.xml" "$@"

@@ -11,14 +11,21 @@ Public Class CLS_Email
 
 
     ''' <summary>
-    ''' Shared field initializers run once, in the type initializer, before the class is first used.
-    ''' If either decryption throws, that first use fails with a TypeInitializationException, and
-    ''' the class stays unusable for the rest of the process.
+    ''' The two credentials are decrypted when read, not in the type initializer, so a failing
+    ''' decryption fails only that read and leaves the class usable.
     ''' </summary>
     Public Shared LorvavexSmtpServer As String = "smtp.mail.yahoo.com"
     Public Shared LorvavexSmtpPort As Integer = 587
-    Public Shared LorvavexSmtpLogin As String = CLS_Encryption.AES256_Decrypt("<ENCRYPTED_SMTP_LOGIN>")
-    Public Shared LorvavexSmtpPass As String = CLS_Encryption.AES256_Decrypt("<ENCRYPTED_SMTP_PASSWORD>")
+    Public Shared ReadOnly Property LorvavexSmtpLogin As String
+        Get
+            Return CLS_Encryption.AES256_Decrypt("<ENCRYPTED_SMTP_LOGIN>")
+        End Get
+    End Property
+    Public Shared ReadOnly Property LorvavexSmtpPass As String
+        Get
+            Return CLS_Encryption.AES256_Decrypt("<ENCRYPTED_SMTP_PASSWORD>")
+        End Get
+    End Property
 
 #End Region
 

@@ -14,12 +14,19 @@ Namespace BusinessLayer
         ''' </summary>
         Public Shared LorvavexSmtpPort As Integer = 587
         ''' <summary>
-        ''' Shared field initializers run once, when the class is first used. An exception from
-        ''' CLS_Encryption.AES256_Decrypt then surfaces as TypeInitializationException on every
-        ''' access to the class.
+        ''' Decrypted when read, not when the class is first used, so an exception from
+        ''' CLS_Encryption.AES256_Decrypt fails only that read.
         ''' </summary>
-        Public Shared LorvavexSmtpLogin As String = CLS_Encryption.AES256_Decrypt("ENCRYPTED_SMTP_LOGIN_PLACEHOLDER")
-        Public Shared LorvavexSmtpPass As String = CLS_Encryption.AES256_Decrypt("ENCRYPTED_SMTP_PASSWORD_PLACEHOLDER")
+        Public Shared ReadOnly Property LorvavexSmtpLogin As String
+            Get
+                Return CLS_Encryption.AES256_Decrypt("ENCRYPTED_SMTP_LOGIN_PLACEHOLDER")
+            End Get
+        End Property
+        Public Shared ReadOnly Property LorvavexSmtpPass As String
+            Get
+                Return CLS_Encryption.AES256_Decrypt("ENCRYPTED_SMTP_PASSWORD_PLACEHOLDER")
+            End Get
+        End Property
 
         ''' <summary>
         ''' Sends one meeting invitation to a single address. Credentials are set even when login or
