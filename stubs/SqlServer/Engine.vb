@@ -100,10 +100,10 @@ Partial Friend Class Session
     End Function
 
     Public Shared Function OpenFile(file As String) As SqliteConnection
-        Dim cn As New SqliteConnection("Data Source=" & file & ";Version=3;BinaryGUID=False;Default Timeout=30")
+        Dim cn As New SqliteConnection("Data Source=" & file & ";Version=3;BinaryGUID=False;Default Timeout=30;Journal Mode=WAL")
         cn.Open()
         Using cmd = cn.CreateCommand()
-            cmd.CommandText = "PRAGMA journal_mode=WAL; PRAGMA foreign_keys=ON; CREATE TABLE IF NOT EXISTS __procedures (name TEXT PRIMARY KEY COLLATE NOCASE, definition TEXT NOT NULL)"
+            cmd.CommandText = "PRAGMA foreign_keys=ON; CREATE TABLE IF NOT EXISTS __procedures (name TEXT PRIMARY KEY COLLATE NOCASE, definition TEXT NOT NULL)"
             cmd.ExecuteNonQuery()
         End Using
         Return cn

@@ -245,7 +245,10 @@ Friend Module TSql
 
         Function EndsBefore(word As String, first As String, prev As Tok, seenSet As Boolean, seenValues As Boolean, condition As Boolean) As Boolean
             If Not Starters.Contains(word) Then Return False
-            If prev.IsWord("ON", "FOR", "OR") Then Return False
+            ' ON DELETE/UPDATE (a foreign key), FOR UPDATE, CREATE OR ALTER continue the statement
+            If prev.IsWord("ON") AndAlso (word = "DELETE" OrElse word = "UPDATE") AndAlso first <> "SET" Then Return False
+            If prev.IsWord("FOR") AndAlso word = "UPDATE" Then Return False
+            If prev.IsWord("OR") AndAlso word = "ALTER" Then Return False
             If condition Then Return word <> "SELECT" OrElse Not prev.IsWord("UNION", "ALL", "EXCEPT", "INTERSECT", "EXISTS", "NOT")
             Select Case word
                 Case "SELECT"
