@@ -28,4 +28,13 @@ Public Module Funciones
         End Try
     End Function
 
+    ''' <summary>
+    ''' The text with only its letters and digits (A-Z, a-z, 0-9) left; CLS_AssemblyManager names a
+    ''' plug-in's application domain with it. Nothing and an empty text are given back as they are.
+    ''' </summary>
+    Public Function RemoveSpecialCharacters(ByVal value As String) As String
+        If String.IsNullOrEmpty(value) Then Return value
+        Return System.Text.RegularExpressions.Regex.Replace(value, "[^A-Za-z0-9]", String.Empty)
+    End Function
+
 End Module
