@@ -329,14 +329,15 @@ Friend Module TSql
             ElseIf k.Kind = TokKind.Word AndAlso nxt IsNot Nothing AndAlso nxt.Is_("(") Then
                 Select Case k.Upper
                     Case "GETDATE", "SYSDATETIME", "CURRENT_TIMESTAMP"
+                        ' whole seconds, so the value reads back equal through datetime's 1/300 s steps
                         If i + 2 < t.Count AndAlso t(i + 2).Is_(")") Then
                             t.RemoveRange(i, 3)
-                            t.Insert(i, MakeTok(TokKind.Word, "strftime('%Y-%m-%d %H:%M:%f','now','localtime')"))
+                            t.Insert(i, MakeTok(TokKind.Word, "strftime('%Y-%m-%d %H:%M:%S.000','now','localtime')"))
                         End If
                     Case "GETUTCDATE", "SYSUTCDATETIME"
                         If i + 2 < t.Count AndAlso t(i + 2).Is_(")") Then
                             t.RemoveRange(i, 3)
-                            t.Insert(i, MakeTok(TokKind.Word, "strftime('%Y-%m-%d %H:%M:%f','now')"))
+                            t.Insert(i, MakeTok(TokKind.Word, "strftime('%Y-%m-%d %H:%M:%S.000','now')"))
                         End If
                     Case "SCOPE_IDENTITY"
                         If i + 2 < t.Count AndAlso t(i + 2).Is_(")") Then
@@ -357,7 +358,7 @@ Friend Module TSql
                         End If
                 End Select
             ElseIf k.IsWord("CURRENT_TIMESTAMP") Then
-                t(i) = MakeTok(TokKind.Word, "strftime('%Y-%m-%d %H:%M:%f','now','localtime')")
+                t(i) = MakeTok(TokKind.Word, "strftime('%Y-%m-%d %H:%M:%S.000','now','localtime')")
             ElseIf k.IsWord("IDENTITY") AndAlso isCreateTable Then
                 TranslateIdentity(t, i)
                 Continue While
