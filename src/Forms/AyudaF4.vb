@@ -113,7 +113,7 @@ Public Class AyudaF4
 
         Dim RowsFiltradas() As DataRow
         If tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.String")) Then
-            RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " LIKE " & PalabraFiltro & "%")
+            RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " LIKE '" & PalabraFiltro.Replace("'", "''") & "%'")
         ElseIf tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.DateTime")) Then
             Try
                 ' CDate only checks the text. If it fails, the filter falls back to IS NULL and
@@ -192,7 +192,7 @@ Public Class AyudaF4
         tabla2.Rows.Clear()
         Dim RowsFiltradas() As DataRow
         If tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.String")) Then
-            RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " LIKE " & Me.tbFiltro.Text & "%")
+            RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " LIKE '" & Me.tbFiltro.Text.Replace("'", "''") & "%'")
         ElseIf tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.DateTime")) Then
             Try
                 Dim fecha As Date = CDate(Me.tbFiltro.Text)
@@ -226,17 +226,17 @@ Public Class AyudaF4
         If tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.String")) Or tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.DateTime")) Then
             If ColumnaFiltrado2 <> String.Empty Then
                 If tabla.Columns.Item(ColumnaFiltrado2).DataType.Equals(Type.GetType("System.String")) Or tabla.Columns.Item(ColumnaFiltrado2).DataType.Equals(Type.GetType("System.DateTime")) Then
-                    RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & "=#" & dgAyuda.Item(dgAyuda.CurrentRowIndex, 0) & " AND " & ColumnaFiltrado2 & "=#" & dgAyuda.Item(dgAyuda.CurrentRowIndex, 1) & "#")
+                    RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & "=" & Literal(ColumnaFiltrado1, dgAyuda.Item(dgAyuda.CurrentRowIndex, 0)) & " AND " & ColumnaFiltrado2 & "=" & Literal(ColumnaFiltrado2, dgAyuda.Item(dgAyuda.CurrentRowIndex, 1)))
                 Else
-                    RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & "=#" & dgAyuda.Item(dgAyuda.CurrentRowIndex, 0) & " AND " & ColumnaFiltrado2 & " = " & dgAyuda.Item(dgAyuda.CurrentRowIndex, 1))
+                    RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & "=" & Literal(ColumnaFiltrado1, dgAyuda.Item(dgAyuda.CurrentRowIndex, 0)) & " AND " & ColumnaFiltrado2 & " = " & dgAyuda.Item(dgAyuda.CurrentRowIndex, 1))
                 End If
             Else
-                RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & "=#" & dgAyuda.Item(dgAyuda.CurrentRowIndex, 0) & "#")
+                RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & "=" & Literal(ColumnaFiltrado1, dgAyuda.Item(dgAyuda.CurrentRowIndex, 0)))
             End If
         Else
             If ColumnaFiltrado2 <> String.Empty Then
                 If tabla.Columns.Item(ColumnaFiltrado2).DataType.Equals(Type.GetType("System.String")) Or tabla.Columns.Item(ColumnaFiltrado2).DataType.Equals(Type.GetType("System.DateTime")) Then
-                    RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & " = " & dgAyuda.Item(dgAyuda.CurrentRowIndex, 0) & " AND " & ColumnaFiltrado2 & "=#" & dgAyuda.Item(dgAyuda.CurrentRowIndex, 1) & "#")
+                    RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & " = " & dgAyuda.Item(dgAyuda.CurrentRowIndex, 0) & " AND " & ColumnaFiltrado2 & "=" & Literal(ColumnaFiltrado2, dgAyuda.Item(dgAyuda.CurrentRowIndex, 1)))
                 Else
                     RowsFiltradas = tabla2.Select(ColumnaFiltrado1 & " = " & dgAyuda.Item(dgAyuda.CurrentRowIndex, 0) & " AND " & ColumnaFiltrado2 & " = " & dgAyuda.Item(dgAyuda.CurrentRowIndex, 1))
                 End If
@@ -252,6 +252,16 @@ Public Class AyudaF4
 
         Me.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' A key value written for the filter: text between quotes, a date between #.
+    ''' </summary>
+    Private Function Literal(ByVal Columna As String, ByVal Valor As Object) As String
+        If tabla.Columns.Item(Columna).DataType.Equals(Type.GetType("System.String")) Then
+            Return "'" & CStr(Valor).Replace("'", "''") & "'"
+        End If
+        Return "#" & CStr(Valor) & "#"
+    End Function
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
         Me.Dispose()

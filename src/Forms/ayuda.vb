@@ -179,7 +179,7 @@ Public Class ayuda
                     Me.m_Vista.ImportRow(fila)
                 Next
             Else
-                filas = Me.m_DataSource.Select(Me.m_Campo1 & " = ", Me.m_Campo1)
+                filas = Me.m_DataSource.Select(If(Me.m_Filtro.Trim = String.Empty, String.Empty, Me.m_Campo1 & " = '" & Me.m_Filtro.Trim.Replace("'", "''") & "'"), Me.m_Campo1)
                 Me.m_Vista = Me.m_DataSource.Clone
                 For Each fila In filas
                     Me.m_Vista.ImportRow(fila)

@@ -164,7 +164,7 @@ Public Class ayudaMultiplex
         desplegarInformacion()
     End Sub
 
-    Private Sub btnSeleccionarTodo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeseleccionarTodo.Click
+    Private Sub btnSeleccionarTodo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSeleccionarTodo.Click
         Try
             For Each lstItem As ListViewItem In Me.lvDatos.Items
                 lstItem.Checked = True
@@ -174,7 +174,7 @@ Public Class ayudaMultiplex
         End Try
     End Sub
 
-    Private Sub btnDeseleccionarTodo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSeleccionarTodo.Click
+    Private Sub btnDeseleccionarTodo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeseleccionarTodo.Click
         Try
             For Each lstItem As ListViewItem In Me.lvDatos.Items
                 lstItem.Checked = False

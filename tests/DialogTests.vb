@@ -1,0 +1,253 @@
+Imports System.Data.SqlClient
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports LORVAVEX.EVRERA.BusinessLayer
+Imports LORVAVEX.EVRERA.Components
+Imports LORVAVEX.EVRERA.Controls
+Imports LORVAVEX.EVRERA.Forms
+
+''' <summary>The dialogs and controls that need no database (and frmLlenaTabla), driven as a caller
+''' and a user would under Xvfb.</summary>
+Public Class DialogTests
+
+    Private Shared Function Table(columns As String, ParamArray rows As Object()()) As DataTable
+        Dim t As New DataTable("Datos")
+        For Each c In columns.Split(","c)
+            Dim parts = c.Split(":"c)
+            t.Columns.Add(parts(0), If(parts.Length > 1, Type.GetType("System." & parts(1)), GetType(String)))
+        Next
+        For Each r In rows
+            t.Rows.Add(r)
+        Next
+        Return t
+    End Function
+
+    Private Shared Function Column(t As DataTable, name As String) As String()
+        Return t.Rows.Cast(Of DataRow).Select(Function(r) r(name).ToString()).ToArray()
+    End Function
+
+    Private Shared ReadOnly Clientes As Func(Of DataTable) =
+        Function() Table("Clave,Nombre", {"C13", "Gamma"}, {"B02", "Beta"}, {"A01", "Alfa"})
+
+    <Fact>
+    Public Sub AyudaReturnsTheRowPickedWithEnter()
+        Using boxes As New MessageBoxes
+            Dim f As New ayuda(Clientes()) With {.Campo1 = "Clave", .Titulo1 = "Clave", .Campo2 = "Nombre", .Titulo2 = "Nombre", .Filtro = "1"}
+            f.Show()
+            Snap(f, "ayuda")
+            Dim grid = Ctl(Of customGrid_)(f, "grdAyuda")
+            Assert.Equal({"A01", "C13"}, Column(grid.DataSource, "Clave"))
+            Keys(grid, "{DOWN}{ENTER}")
+            Assert.True(f.IsDisposed)
+            Assert.Equal("Gamma", f.SelectedRow("Nombre"))
+            Assert.Empty(boxes.Texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AyudaFiltersANumberColumnOnTheValueGiven()
+        Using boxes As New MessageBoxes
+            For Each filtro In {"12", ""}
+                Dim f As New ayuda(Table("Id:Int32,Nombre", {12, "Doce"}, {2, "Dos"}, {1, "Uno"})) With {.Campo1 = "Id", .Campo2 = "Nombre", .Filtro = filtro}
+                f.Show()
+                Pump()
+                Dim shown = Column(Ctl(Of customGrid_)(f, "grdAyuda").DataSource, "Id")
+                f.Dispose()
+                Assert.Equal(If(filtro = "", {"1", "2", "12"}, {"12"}), shown)
+            Next
+            Assert.Empty(boxes.Texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AyudaMultipleReturnsTheTickedValues()
+        For Each ticked In {({0, 2}), ({0, 1, 2})}
+            Dim f As New ayudaMultiple With {.DataSource = Clientes(), .Display = "Nombre", .Valor = "Clave"}
+            f.Show()
+            Pump()
+            Dim lista = Ctl(Of CheckedListBox)(f, "clbLista")
+            Assert.Equal({"Gamma", "Beta", "Alfa"}, lista.Items.Cast(Of Object).Select(Function(i) lista.GetItemText(i)).ToArray())
+            For Each i In ticked
+                lista.SetItemChecked(i, True)
+            Next
+            Snap(f, "ayudaMultiple")
+            Ctl(Of Button)(f, "btnAceptar").PerformClick()
+            Assert.True(f.IsDisposed)
+            If ticked.Length = 2 Then
+                Assert.Equal("Selección Múltiple", f.Seleccion)
+                Assert.Equal({"C13", "A01", Nothing}, CType(f.Valores, String()))
+            Else
+                ' Every item ticked is the same as none: all of them.
+                Assert.Equal("Todas", f.Seleccion)
+                Assert.Null(f.Valores)
+            End If
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AyudaMultiplexReturnsTheTickedCodes()
+        Dim f As New ayudaMultiplex With {.DataSource = Clientes(), .Campo1 = "Clave", .Titulo1 = "Clave", .Campo2 = "Nombre", .Titulo2 = "Nombre", .Seleccion = " B02 ,X"}
+        f.Show()
+        Pump()
+        Snap(f, "ayudaMultiplex")
+        Dim lista = Ctl(Of ListView)(f, "lvDatos")
+        Dim ticks = Function() lista.Items.Cast(Of ListViewItem).Where(Function(i) i.Checked).Select(Function(i) i.Text).ToArray()
+        Assert.Equal({"A01", "B02", "C13"}, lista.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        Assert.Equal({"B02"}, ticks())
+        Ctl(Of Button)(f, "btnSeleccionarTodo").PerformClick()
+        Assert.Equal({"A01", "B02", "C13"}, ticks())
+        Ctl(Of Button)(f, "btnDeseleccionarTodo").PerformClick()
+        Assert.Empty(ticks())
+        lista.Items(0).Checked = True
+        lista.Items(2).Checked = True
+        Ctl(Of Button)(f, "btnOk").PerformClick()
+        Assert.True(f.IsDisposed)
+        Assert.Equal("A01,C13", f.Seleccion)
+    End Sub
+
+    <Fact>
+    Public Sub AyudaF4ReturnsTheRowPickedAfterFiltering()
+        Dim datos = Table("Clave,Nombre,Saldo:Decimal", {"A01", "Alfa", 1D}, {"B01", "Beta uno", 2D}, {"B02", "Beta dos", 3D}, {"BB1", "Bebe", 4D})
+        Dim f As New AyudaF4(datos, "B", "Clave", "Clave", "Nombre", "Nombre")
+        f.Show()
+        Pump()
+        Snap(f, "AyudaF4")
+        Dim shown = Function() Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Clave")
+        Assert.Equal({"B01", "B02", "BB1"}, shown())
+        Dim filtro = Ctl(Of TextBox)(f, "tbFiltro")
+        Keys(filtro, "{END}0")
+        Assert.Equal({"B01", "B02"}, shown())
+        ' The row is picked by narrowing the filter to it: Mono's DataGrid keeps its current row
+        ' at the first once rows are added to the emptied table it shows.
+        Keys(filtro, "2{ENTER}")
+        Assert.True(f.IsDisposed)
+        Assert.Equal(3D, f.RowSelected("Saldo"))
+    End Sub
+
+    <Fact>
+    Public Sub ServerZeroClientConfigSavesHostAndPortAndRefusesBadOnes()
+        Dim info As New CLS_ServerZeroClient.ConnectionInfo With {.HostName = "", .Port = 3578}
+        Dim f As New ServerZeroClientConfig With {.ConnectionInfo = info}
+        Using boxes As New MessageBoxes
+            Dim result = ShowDialog(f, Sub()
+                                           Dim host = Ctl(Of TextBox)(f, "TextEdit1"), port = Ctl(Of NumericUpDown)(f, "SpinEdit1")
+                                           Dim save = Ctl(Of Button)(f, "btnSave")
+                                           Assert.False(host.Enabled)
+                                           Ctl(Of CheckBox)(f, "CheckEdit1").Checked = True
+                                           Assert.True(host.Enabled AndAlso port.Enabled)
+                                           Assert.Equal(3578D, port.Value)
+                                           Snap(f, "ServerZeroClientConfig")
+                                           save.PerformClick()
+                                           Pump()
+                                           Keys(host, "127.0.0.1")
+                                           port.Value = 70000
+                                           save.PerformClick()
+                                           Pump()
+                                           Assert.Equal(DialogResult.None, f.DialogResult)
+                                           Assert.Equal("", info.HostName)
+                                           port.Value = 4100
+                                           save.PerformClick()
+                                       End Sub)
+            Assert.Equal(DialogResult.OK, result)
+            Assert.Equal({"Host name is required.", "Port value must be between 0 and 65535."}, boxes.Texts)
+        End Using
+        Assert.True(info.Enabled)
+        Assert.Equal("127.0.0.1", info.HostName)
+        Assert.Equal(4100, info.Port)
+    End Sub
+
+    <Fact>
+    Public Sub CalculadoraHandsBackTheResultOfTheKeysTyped()
+        ' The digit keys' captions are hidden texts (am.gs), so the digits are typed on the keyboard.
+        For Each accept In {True, False}
+            Dim f As New Calculadora
+            Dim target As New TextBox With {.Text = "sin cambio"}
+            Dim run = WhenShown(f, Sub()
+                                    Dim display = Ctl(Of TextBox)(f, "Resultado")
+                                    Keys(display, "12+30=")
+                                    Assert.Equal("42", display.Text)
+                                    Keys(display, "9-4-1=")
+                                    Assert.Equal("4", display.Text)
+                                    Keys(display, "96")
+                                    Ctl(Of Button)(f, "BotonDiv").PerformClick()
+                                    Keys(display, "4")
+                                    Ctl(Of Button)(f, "BotonIgual").PerformClick()
+                                    Assert.Equal("24", display.Text)
+                                    Snap(f, "Calculadora")
+                                    Ctl(Of Button)(f, If(accept, "ButtonAceptar", "ButtonCancel")).PerformClick()
+                                End Sub)
+            f.Calcula_(target)
+            run.Check()
+            Assert.Equal(If(accept, "24", "sin cambio"), target.Text)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub FrmLlenaTablaLoadsTheRowsOfAQuery()
+        Dim conn = "Data Source=" & Environment.GetEnvironmentVariable("LORVAVEX_SQL_SERVER") & ";Initial Catalog=master;User ID=sa;Password=x"
+        Using cn As New SqlConnection(conn), cmd As New SqlCommand("CREATE TABLE LlenaTabla (Id INT, Concepto NVARCHAR(40)); " &
+                "INSERT INTO LlenaTabla VALUES (1, N'Renta'); INSERT INTO LlenaTabla VALUES (2, N'Luz'); INSERT INTO LlenaTabla VALUES (3, N'Agua')", cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        Using boxes As New MessageBoxes
+            Dim f As New frmLlenaTabla("select Id, Concepto from LlenaTabla where Id > 1", conn)
+            ShowDialog(f, Sub()
+                              Snap(f, "frmLlenaTabla")
+                              Activate(f)
+                          End Sub)
+            Assert.Empty(boxes.Texts)
+            Assert.Equal({"Luz", "Agua"}, Column(f.Tabla, "Concepto"))
+            Assert.Equal(GetType(Integer), f.Tabla.Columns("Id").DataType)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListViewDetailsShowsTheTableItIsGiven()
+        Using host As New Form With {.ClientSize = New Size(400, 200)}
+            Dim lista As New CTRL_LISTVIEW_DETAILS With {.Dock = DockStyle.Fill}
+            host.Controls.Add(lista)
+            host.Show()
+            lista.DataSource = Table("clave ,Nombre", {"A01", " Alfa "}, {"B02", "Beta"})
+            Pump()
+            Snap(host, "CTRL_LISTVIEW_DETAILS")
+            Dim view = Ctl(Of ListView)(lista, "ListView1")
+            Assert.Equal({"CLAVE", "NOMBRE"}, view.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).ToArray())
+            Assert.Equal({"A01|Alfa", "B02|Beta"}, view.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadingSplashShowsWhatItIsGiven()
+        Using host As New Form With {.ClientSize = New Size(500, 300)}
+            host.Show()
+            Dim splash As New CTRL_LoadingSplash(host, CTRL_LoadingSplash.eLoadingType.ProgressBar)
+            Pump()
+            Assert.False(splash.Visible)
+            splash.Show("Cargando", "Paso 1 de 3")
+            splash.SetProgressValue(150)
+            Pump()
+            Snap(host, "CTRL_LoadingSplash")
+            Assert.True(splash.Visible)
+            Dim centred = Function(w As Integer) New Point(CInt((w - splash.Width) / 2), CInt((300 - splash.Height) / 2))
+            Assert.Equal(centred(500), splash.Location)
+            Assert.Equal({"Cargando", "Paso 1 de 3"}, {Ctl(Of Label)(splash, "lblDescription").Text, Ctl(Of Label)(splash, "lblTop").Text})
+            Dim bar = Ctl(Of ProgressBar)(splash, "ProgressBarControl1")
+            Assert.True(bar.Visible)
+            Assert.True(splash.ClientRectangle.Contains(bar.Bounds))
+            Assert.False(Ctl(Of Control)(splash, "ProgressPanel1").Visible)
+            Assert.Equal(100, bar.Value)
+            splash.SetProgressValue(-5)
+            Assert.Equal(0, bar.Value)
+            host.ClientSize = New Size(700, 300)
+            Pump()
+            Assert.Equal(centred(700), splash.Location)
+            Dim spinner As New CTRL_LoadingSplash(host)
+            spinner.Show("Espere", "")
+            Pump()
+            Assert.True(Ctl(Of Control)(spinner, "ProgressPanel1").Visible)
+            Assert.False(Ctl(Of ProgressBar)(spinner, "ProgressBarControl1").Visible)
+        End Using
+    End Sub
+
+End Class
