@@ -13,6 +13,13 @@ Public Class MailTests
         Return Directory.CreateDirectory(Path.Combine(If(Environment.GetEnvironmentVariable("LORVAVEX_TEST_WORK"), Path.GetTempPath()), "mail-" & name & "-" & Guid.NewGuid().ToString("N"))).FullName
     End Function
 
+    ' A file of that name and text in a new folder, to attach.
+    Private Shared Function NewAttachment(folder As String, fileName As String, text As String) As String
+        Dim fullName = Path.Combine(Dir(folder), fileName)
+        File.WriteAllText(fullName, text)
+        Return fullName
+    End Function
+
     ' The messages of the given folder (the sink's maildir or an outbox) whose text holds the tag.
     Private Shared Function Received(folder As String, tag As String) As List(Of String)
         Return Directory.GetFiles(folder, "*", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f)).Where(Function(t) t.Contains(tag)).ToList()
@@ -42,8 +49,7 @@ Public Class MailTests
     <Fact>
     Public Sub SmtpMessageWithCcHtmlAndAttachmentReachesTheSink()
         Dim tag = Guid.NewGuid().ToString("N")
-        Dim attachment = Path.Combine(Dir("att"), "factura.txt")
-        File.WriteAllText(attachment, "adjunto " & tag)
+        Dim attachment = NewAttachment("att", "factura.txt", "adjunto " & tag)
         CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "ventas@example.com", "Ventas", New List(Of String) From {"ana@example.com", "no es correo"},
                                    "Pedido " & tag, "<p>Hola <b>Ana</b></p>", False, True, New List(Of String) From {attachment, "/no/existe.txt"}, False,
                                    New List(Of String) From {"luis@example.com", "eva@example.com"})
@@ -113,8 +119,7 @@ Public Class MailTests
     <Fact>
     Public Sub SendGridMailReachesTheApi()
         Dim tag = Guid.NewGuid().ToString("N")
-        Dim attachment = Path.Combine(Dir("sg"), "lista.csv")
-        File.WriteAllText(attachment, "a,b")
+        Dim attachment = NewAttachment("sg", "lista.csv", "a,b")
         Dim result = New CLS_EmailSendGrid_BAL("clave-de-prueba", "avisos@example.com").SendMail("avisos@example.com", "Avisos", {"ana@example.com"}, "Aviso " & tag, "<i>hola</i>",
                                                                                                 True, True, {attachment}, True, {"luis@example.com"})
         Assert.True(result.Sended, result.Message)
@@ -127,8 +132,7 @@ Public Class MailTests
     <Fact>
     Public Sub OutlookSendLeavesTheMessageInTheOutbox()
         Dim tag = Guid.NewGuid().ToString("N")
-        Dim attachment = Path.Combine(Dir("ol"), "reporte.txt")
-        File.WriteAllText(attachment, "r")
+        Dim attachment = NewAttachment("ol", "reporte.txt", "r")
         CLS_Email.SendEmailByOutlook("Reporte " & tag, "<p>Adjunto</p>", New List(Of String) From {"ana@example.com", "luis@example.com"},
                                      New List(Of String) From {"eva@example.com"}, New List(Of String) From {attachment})
         Dim msg = Received(Environment.GetEnvironmentVariable("OUTLOOK_OUTBOX"), tag).Single()

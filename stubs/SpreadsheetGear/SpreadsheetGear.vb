@@ -165,7 +165,7 @@ Friend Class Worksheet
         Get
             Dim used = ws.RangeUsed()
             If used Is Nothing Then Return New Range(ws, 0, 0, 0, 0)
-            Return New Range(ws, used.FirstRow().RowNumber() - 1, used.FirstColumn().ColumnNumber() - 1, used.LastRow().RowNumber() - 1, used.LastColumn().ColumnNumber() - 1)
+            Return Range.Over(ws, used)
         End Get
     End Property
 
@@ -195,11 +195,21 @@ Friend Class Range
         End Get
     End Property
 
+    Private ReadOnly Property FirstCell As IXLCell
+        Get
+            Return ws.Cell(r1 + 1, c1 + 1)
+        End Get
+    End Property
+
+    ' The zero-based range that covers the same cells as a ClosedXML range of the sheet.
+    Friend Shared Function Over(ws As IXLWorksheet, a As IXLRange) As Range
+        Return New Range(ws, a.FirstRow().RowNumber() - 1, a.FirstColumn().ColumnNumber() - 1, a.LastRow().RowNumber() - 1, a.LastColumn().ColumnNumber() - 1)
+    End Function
+
     ' An address such as "A1" or "B2:C5", counted from the sheet's first cell.
     Public ReadOnly Property Item(address As String) As IRange Implements IRange.Item
         Get
-            Dim a = ws.Range(address)
-            Return New Range(ws, a.FirstRow().RowNumber() - 1, a.FirstColumn().ColumnNumber() - 1, a.LastRow().RowNumber() - 1, a.LastColumn().ColumnNumber() - 1)
+            Return Over(ws, ws.Range(address))
         End Get
     End Property
 
@@ -212,7 +222,7 @@ Friend Class Range
 
     Public Property Value As Object Implements IRange.Value
         Get
-            Dim v = ws.Cell(r1 + 1, c1 + 1).Value
+            Dim v = FirstCell.Value
             If v.IsBlank Then Return Nothing
             If v.IsNumber Then Return v.GetNumber()
             If v.IsBoolean Then Return v.GetBoolean()
@@ -226,7 +236,7 @@ Friend Class Range
 
     Public Property Locked As Boolean Implements IRange.Locked
         Get
-            Return ws.Cell(r1 + 1, c1 + 1).Style.Protection.Locked
+            Return FirstCell.Style.Protection.Locked
         End Get
         Set(value As Boolean)
             If IsWholeColumns Then XLColumns.Style.Protection.Locked = value Else XL.Style.Protection.Locked = value
@@ -274,7 +284,7 @@ Friend Class Range
 
     Public Property Color As System.Drawing.Color Implements IInterior.Color
         Get
-            Return ws.Cell(r1 + 1, c1 + 1).Style.Fill.BackgroundColor.Color
+            Return FirstCell.Style.Fill.BackgroundColor.Color
         End Get
         Set(value As System.Drawing.Color)
             XL.Style.Fill.BackgroundColor = XLColor.FromColor(value)
@@ -283,7 +293,7 @@ Friend Class Range
 
     Public Property Bold As Boolean Implements IFont.Bold
         Get
-            Return ws.Cell(r1 + 1, c1 + 1).Style.Font.Bold
+            Return FirstCell.Style.Font.Bold
         End Get
         Set(value As Boolean)
             XL.Style.Font.Bold = value

@@ -77,35 +77,11 @@ Friend Module TSql
                 i = If(e < 0, n, e + 2)
                 kind = TokKind.Space
             ElseIf c = "'"c OrElse ((c = "N"c OrElse c = "n"c) AndAlso i + 1 < n AndAlso sql(i + 1) = "'"c) Then
-                i = If(c = "'"c, i + 1, i + 2)
-                While True
-                    If i >= n Then Throw New SqlSyntaxError("Unclosed quotation mark after the character string '" & sql.Substring(start) & "'.")
-                    If sql(i) = "'"c Then
-                        If i + 1 < n AndAlso sql(i + 1) = "'"c Then
-                            i += 2
-                        Else
-                            i += 1 : Exit While
-                        End If
-                    Else
-                        i += 1
-                    End If
-                End While
+                i = SkipQuoted(sql, If(c = "'"c, i + 1, i + 2), "'"c, start)
                 kind = TokKind.Str
             ElseIf c = "["c OrElse c = """"c Then
                 Dim close = If(c = "["c, "]"c, """"c)
-                i += 1
-                While True
-                    If i >= n Then Throw New SqlSyntaxError("Unclosed quotation mark after the character string '" & sql.Substring(start) & "'.")
-                    If sql(i) = close Then
-                        If i + 1 < n AndAlso sql(i + 1) = close Then
-                            i += 2
-                        Else
-                            i += 1 : Exit While
-                        End If
-                    Else
-                        i += 1
-                    End If
-                End While
+                i = SkipQuoted(sql, i + 1, close, start)
                 kind = TokKind.Quoted
             ElseIf c = "@"c Then
                 i += 1
@@ -136,6 +112,26 @@ Friend Module TSql
         Return res
     End Function
 
+    ''' <summary>
+    ''' The index just past the closing quote of a string or quoted name whose text goes on at i (a
+    ''' doubled closing quote stays inside); start is where the token began, for the error.
+    ''' </summary>
+    Private Function SkipQuoted(sql As String, i As Integer, close As Char, start As Integer) As Integer
+        Dim n = sql.Length
+        While i < n
+            If sql(i) = close Then
+                If i + 1 < n AndAlso sql(i + 1) = close Then
+                    i += 2
+                Else
+                    Return i + 1
+                End If
+            Else
+                i += 1
+            End If
+        End While
+        Throw New SqlSyntaxError("Unclosed quotation mark after the character string '" & sql.Substring(start) & "'.")
+    End Function
+
     ' Words that start a statement; a simple statement ends before one of them (see EndsBefore).
     Private ReadOnly Starters As String() = {"SELECT", "INSERT", "UPDATE", "DELETE", "SET", "DECLARE", "EXEC", "EXECUTE",
         "RETURN", "IF", "WHILE", "PRINT", "RAISERROR", "CREATE", "DROP", "ALTER", "TRUNCATE", "BEGIN", "COMMIT",
@@ -154,7 +150,7 @@ Friend Module TSql
 
         Sub New(sql As String)
             Src = sql
-            T = Lex(sql).Where(Function(x) x.Kind <> TokKind.Space).ToList()
+            T = Words(sql)
         End Sub
 
         Function Peek(Optional k As Integer = 0) As Tok

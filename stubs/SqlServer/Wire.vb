@@ -23,41 +23,33 @@ Friend Class WireReader
         Pos += 1
         Return Data(Pos - 1)
     End Function
+    ''' <summary>Moves past the size bytes of a value just read at Pos and returns that value.</summary>
+    Private Function Passed(Of T)(value As T, size As Integer) As T
+        Pos += size
+        Return value
+    End Function
     Public Function U16() As Integer
-        Dim v = BitConverter.ToUInt16(Data, Pos)
-        Pos += 2
-        Return v
+        Return Passed(BitConverter.ToUInt16(Data, Pos), 2)
     End Function
     Public Function I32() As Integer
-        Dim v = BitConverter.ToInt32(Data, Pos)
-        Pos += 4
-        Return v
+        Return Passed(BitConverter.ToInt32(Data, Pos), 4)
     End Function
     Public Function U32() As UInteger
-        Dim v = BitConverter.ToUInt32(Data, Pos)
-        Pos += 4
-        Return v
+        Return Passed(BitConverter.ToUInt32(Data, Pos), 4)
     End Function
     Public Function I64() As Long
-        Dim v = BitConverter.ToInt64(Data, Pos)
-        Pos += 8
-        Return v
+        Return Passed(BitConverter.ToInt64(Data, Pos), 8)
     End Function
     Public Function U64() As ULong
-        Dim v = BitConverter.ToUInt64(Data, Pos)
-        Pos += 8
-        Return v
+        Return Passed(BitConverter.ToUInt64(Data, Pos), 8)
     End Function
     Public Function Bytes(n As Integer) As Byte()
         Dim b(n - 1) As Byte
         Array.Copy(Data, Pos, b, 0, n)
-        Pos += n
-        Return b
+        Return Passed(b, n)
     End Function
     Public Function Ucs2(chars As Integer) As String
-        Dim s = Encoding.Unicode.GetString(Data, Pos, chars * 2)
-        Pos += chars * 2
-        Return s
+        Return Passed(Encoding.Unicode.GetString(Data, Pos, chars * 2), chars * 2)
     End Function
     Public Function BVarChar() As String
         Return Ucs2(U8())
@@ -106,14 +98,18 @@ Friend Class WireWriter
     Public Sub Ucs2(s As String)
         Bytes(Encoding.Unicode.GetBytes(s))
     End Sub
-    Public Sub BVarChar(s As String)
+    ''' <summary>The text to write, empty for Nothing, cut to the most characters its length field can count.</summary>
+    Private Shared Function Clipped(s As String, most As Integer) As String
         If s Is Nothing Then s = ""
-        If s.Length > 255 Then s = s.Substring(0, 255)
+        If s.Length > most Then s = s.Substring(0, most)
+        Return s
+    End Function
+    Public Sub BVarChar(s As String)
+        s = Clipped(s, 255)
         U8(s.Length) : Ucs2(s)
     End Sub
     Public Sub UsVarChar(s As String)
-        If s Is Nothing Then s = ""
-        If s.Length > 65535 Then s = s.Substring(0, 65535)
+        s = Clipped(s, 65535)
         U16(s.Length) : Ucs2(s)
     End Sub
     ''' <summary>Overwrites a 16-bit value already written (used to patch lengths and DONE flags).</summary>
