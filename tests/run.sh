@@ -63,6 +63,18 @@ for p in sys.argv[1:]:
         except OSError: time.sleep(0.1)
 PY
 
+# A printer for the print previews (Mono's need an installed printer): Debian's CUPS scheduler on a
+# free 127.0.0.1 port, with one default queue, "lorvavex", that prints to /dev/null.
+cups="$work/cups"; mkdir -p "$cups/spool" "$cups/cache" "$cups/state" "$cups/log"
+cups_port=$(freeport); export CUPS_SERVER="127.0.0.1:$cups_port"
+printf 'Listen %s\nLogLevel warn\nBrowsing No\nDefaultAuthType None\n<Location />\n  Order allow,deny\n  Allow all\n</Location>\n<Location /admin>\n  Order allow,deny\n  Allow all\n</Location>\n<Policy default>\n  <Limit All>\n    Order deny,allow\n  </Limit>\n</Policy>\n' \
+    "$CUPS_SERVER" >"$cups/cupsd.conf"
+printf 'ServerRoot %s\nRequestRoot %s/spool\nTempDir %s/spool\nCacheDir %s/cache\nStateDir %s/state\nErrorLog %s/log/error_log\nAccessLog %s/log/access_log\nPageLog %s/log/page_log\nFileDevice Yes\nSandboxing Relaxed\n' \
+    "$cups" "$cups" "$cups" "$cups" "$cups" "$cups" "$cups" "$cups" >"$cups/cups-files.conf"
+cupsd -f -c "$cups/cupsd.conf" -s "$cups/cups-files.conf" >"$cups/log/cupsd.log" 2>&1 & pids+=($!)
+for _ in $(seq 100); do (exec 3<>"/dev/tcp/127.0.0.1/$cups_port") 2>/dev/null && break; sleep 0.1; done
+{ lpadmin -p lorvavex -E -v file:///dev/null -P tests/lorvavex.ppd && lpadmin -d lorvavex; } >>"$cups/log/cupsd.log" 2>&1
+
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/LORVAVEX.EVRERA.Tests.dll \
     -parallel none -noappdomain -xml "$work/results.xml" "$@"

@@ -69,7 +69,7 @@ Public Class CTRL_LISTA
         Dim dt As DataTable = Nothing
         Try
             ' The procedure's second argument picks the list variant: 0 here, 1 in GetListData1.
-            dt = DataAccess.SqlHelper.ExecuteDatatable("seg_SelectListaBenefic " & User.ToString & " , 0", GLOBAL.CONFIG.CONN_STRING_PASS)
+            dt = DataAccess.SqlHelper.ExecuteDatatable("seg_SelectListaBenefic " & User.ToString & " , 0", [GLOBAL].CONFIG.CONN_STRING_PASS)
 
         Catch ex As Exception
             MessageBox.Show("ERROR AL CARGAR DATOS DE LISTA: " & ex.Message)
@@ -81,7 +81,7 @@ Public Class CTRL_LISTA
     Private Function GetListData1(ByVal User As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Try
-            dt = DataAccess.SqlHelper.ExecuteDatatable("seg_SelectListaBenefic " & User.ToString & " , 1", GLOBAL.CONFIG.CONN_STRING_PASS)
+            dt = DataAccess.SqlHelper.ExecuteDatatable("seg_SelectListaBenefic " & User.ToString & " , 1", [GLOBAL].CONFIG.CONN_STRING_PASS)
 
         Catch ex As Exception
             MessageBox.Show("ERROR AL CARGAR DATOS DE LISTA: " & ex.Message)

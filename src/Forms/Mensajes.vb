@@ -287,9 +287,9 @@ Public Class Mensajes
         Dim Locacion As New System.Drawing.Point(8, 136)
 
         Try
-            ' Late-bound read of the sender's SelectedRows, allowed by Option Strict Off. If it
+            ' Late-bound read of the sender's SelectedValue, allowed by Option Strict Off. If it
             ' cannot become an Integer, the catch below reports it and no list opens.
-            ID = CType(sender.SelectedRows, Integer)
+            ID = CType(sender.SelectedValue, Integer)
             Me.Contador += 1
             Me.btnLista.Enabled = False
             Me.btnBandera.Enabled = False

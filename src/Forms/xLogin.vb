@@ -202,9 +202,9 @@ Public Class xLogin
     End Function
 
     Private Sub xLogin_Load(sender As Object, e As EventArgs) Handles Me.Load
-        ' Shows the configured company name. Binding throws at load if CONFIG has no Configuracion
+        ' Shows the configured company name. Binding throws at load if CONFIG has no ProjectName
         ' member.
-        LabelControl3.DataBindings.Add("Text", [GLOBAL].CONFIG, "Configuracion")
+        LabelControl3.DataBindings.Add("Text", [GLOBAL].CONFIG, "ProjectName")
     End Sub
 End Class
 End Namespace
