@@ -141,7 +141,7 @@ Public Module Funciones
             Using cmd As New SqlClient.SqlCommand("UPDATE Cat_CtrlUsuarios SET PASSWORD = @PASSWORD WHERE IDUSUAR = @IDUSUAR")
                 cmd.Parameters.AddWithValue("@PASSWORD", cajas(1).Text)
                 cmd.Parameters.AddWithValue("@IDUSUAR", Usuario.ID)
-                DataAccess.SqlHelper.ExecuteScalar(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
+                DataAccess.SqlHelper.ExecuteNonQuery(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
             End Using
             Usuario.Password = cajas(1).Text
             MessageBox.Show("La contraseña se cambió.", "LORVAVEX", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -177,7 +177,7 @@ Public Module Funciones
                 cmd.Parameters.AddWithValue("@DESCRIPCION", If(Descripcion, String.Empty))
                 cmd.Parameters.AddWithValue("@REFERENCIA", Referencia)
                 cmd.Parameters.AddWithValue("@FECHA", Now)
-                DataAccess.SqlHelper.ExecuteScalar(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
+                DataAccess.SqlHelper.ExecuteNonQuery(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
             End Using
             Return True
         Catch ex As Exception

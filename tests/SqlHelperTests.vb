@@ -48,6 +48,10 @@ Public Class SqlHelperTests
         Dim cs = NewDatabase("CREATE TABLE Clientes (Id int IDENTITY(1,1) PRIMARY KEY, Nombre nvarchar(50) NOT NULL, Saldo money)")
         Assert.Equal(1, SqlHelper.ExecuteNonQuery("INSERT INTO Clientes (Nombre, Saldo) VALUES (N'Ana', 10.5)", cs))
         Assert.Equal(2, SqlHelper.ExecuteNonQuery("INSERT INTO Clientes (Nombre, Saldo) VALUES (N'Luis', 3.25); INSERT INTO Clientes (Nombre, Saldo) VALUES (N'Eva', 7)", cs, 30))
+        Using cmd As New SqlCommand("UPDATE Clientes SET Saldo = Saldo WHERE Saldo > @min")
+            cmd.Parameters.AddWithValue("@min", 5D)
+            Assert.Equal(2, SqlHelper.ExecuteNonQuery(cmd, cs))
+        End Using
 
         Dim dt = SqlHelper.ExecuteDatatable("SELECT Nombre, Saldo FROM Clientes WHERE Saldo >= @min ORDER BY Saldo", New Hashtable From {{"@min", 5D}}, cs, 30)
         Assert.Equal({"Eva", "Ana"}, dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Nombre"))))

@@ -63,7 +63,7 @@ Namespace Classes
         Public Sub Delete()
             Using cmd As New SqlCommand("DELETE FROM Mensajes WHERE men_id = @id")
                 cmd.Parameters.AddWithValue("@id", ID)
-                SqlHelper.ExecuteScalar(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
+                SqlHelper.ExecuteNonQuery(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
             End Using
         End Sub
 
@@ -74,7 +74,7 @@ Namespace Classes
             Using cmd As New SqlCommand("UPDATE Mensajes SET men_status = @status WHERE men_id = @id")
                 cmd.Parameters.AddWithValue("@status", If(Status, String.Empty))
                 cmd.Parameters.AddWithValue("@id", ID)
-                SqlHelper.ExecuteScalar(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
+                SqlHelper.ExecuteNonQuery(cmd, [GLOBAL].CONFIG.CONN_STRING_PASS)
             End Using
         End Sub
 

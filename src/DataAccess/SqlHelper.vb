@@ -342,7 +342,11 @@ Public Class SqlHelper
                         Return cmd.ExecuteNonQuery()
                     End If
                 Else
-                    Return cmd.ExecuteNonQuery()
+                    Using oConn As New SqlConnection(Connectionstring)
+                        oConn.Open()
+                        cmd.Connection = oConn
+                        Return cmd.ExecuteNonQuery()
+                    End Using
                 End If
 
             Else
