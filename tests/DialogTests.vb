@@ -85,6 +85,20 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub AyudaMultipleTicksAndUnticksEveryItem()
+        Dim f As New ayudaMultiple With {.DataSource = Clientes(), .Display = "Nombre", .Valor = "Clave"}
+        f.Show()
+        Pump()
+        Dim lista = Ctl(Of CheckedListBox)(f, "clbLista")
+        lista.SetItemChecked(1, True)
+        Ctl(Of Button)(f, "btnSeleccionar").PerformClick()
+        Assert.Equal({0, 1, 2}, lista.CheckedIndices.Cast(Of Integer).ToArray())
+        Ctl(Of Button)(f, "btnCancelar").PerformClick()
+        Assert.Empty(lista.CheckedIndices)
+        f.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub AyudaMultiplexReturnsTheTickedCodes()
         Dim f As New ayudaMultiplex With {.DataSource = Clientes(), .Campo1 = "Clave", .Titulo1 = "Clave", .Campo2 = "Nombre", .Titulo2 = "Nombre", .Seleccion = " B02 ,X"}
         f.Show()
@@ -122,6 +136,17 @@ Public Class DialogTests
         Keys(filtro, "2{ENTER}")
         Assert.True(f.IsDisposed)
         Assert.Equal(3D, f.RowSelected("Saldo"))
+    End Sub
+
+    <Fact>
+    Public Sub AyudaF4OnAnEmptyTableSaysSoAndCloses()
+        Using boxes As New MessageBoxes
+            Dim f As New AyudaF4(Table("Clave,Nombre"), "", "Clave", "Clave")
+            Assert.Equal(DialogResult.Cancel, f.ShowDialog())
+            Assert.Null(f.RowSelected)
+            Assert.Equal({"No se encontraron resultados."}, boxes.Texts)
+            f.Dispose()
+        End Using
     End Sub
 
     <Fact>
@@ -166,8 +191,6 @@ Public Class DialogTests
                                     Dim display = Ctl(Of TextBox)(f, "Resultado")
                                     Keys(display, "12+30=")
                                     Assert.Equal("42", display.Text)
-                                    Keys(display, "9-4-1=")
-                                    Assert.Equal("4", display.Text)
                                     Keys(display, "96")
                                     Ctl(Of Button)(f, "BotonDiv").PerformClick()
                                     Keys(display, "4")
@@ -176,10 +199,32 @@ Public Class DialogTests
                                     Snap(f, "Calculadora")
                                     Ctl(Of Button)(f, If(accept, "ButtonAceptar", "ButtonCancel")).PerformClick()
                                 End Sub)
-            f.Calcula_(target)
+            Dim result = f.Calcula_(target)
             run.Check()
             Assert.Equal(If(accept, "24", "sin cambio"), target.Text)
+            Assert.Equal(If(accept, 24.0, 0.0), result)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub CalculadoraOperatorKeysApplyTheOperationPressedBefore()
+        Dim f As New Calculadora
+        f.Show()
+        Dim display = Ctl(Of TextBox)(f, "Resultado")
+        Keys(display, "7*6-")
+        Assert.Equal("42", display.Text)
+        Keys(display, "2=")
+        Assert.Equal("40", display.Text)
+        Keys(display, "9-3*2=")
+        Assert.Equal("12", display.Text)
+        Keys(display, "2+3+")
+        Assert.Equal("5", display.Text)
+        ' Dividing by zero shows its message (a hidden text) and drops the pending operation.
+        Keys(display, "8/0+")
+        Assert.Equal(am.gs(1897515855), display.Text)
+        Keys(display, "5=")
+        Assert.Equal("5", display.Text)
+        f.Dispose()
     End Sub
 
     <Fact>
@@ -214,6 +259,9 @@ Public Class DialogTests
             Dim view = Ctl(Of ListView)(lista, "ListView1")
             Assert.Equal({"CLAVE", "NOMBRE"}, view.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).ToArray())
             Assert.Equal({"A01|Alfa", "B02|Beta"}, view.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text).ToArray())
+            lista.DataSource = Table("Id", {"7"})
+            Assert.Equal({"ID"}, view.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).ToArray())
+            Assert.Equal({"7"}, view.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
         End Using
     End Sub
 
@@ -237,6 +285,7 @@ Public Class DialogTests
             Assert.True(splash.ClientRectangle.Contains(bar.Bounds))
             Assert.False(Ctl(Of Control)(splash, "ProgressPanel1").Visible)
             Assert.Equal(100, bar.Value)
+            Assert.Equal(100, splash.ProgressValue)
             splash.SetProgressValue(-5)
             Assert.Equal(0, bar.Value)
             host.ClientSize = New Size(700, 300)

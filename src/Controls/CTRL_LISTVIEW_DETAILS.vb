@@ -23,6 +23,8 @@ Public Class CTRL_LISTVIEW_DETAILS
     Public Sub AddControl()
         Try
             If Not _DataSource Is Nothing Then
+                ' The columns and rows of an earlier table go first, so only this one is shown.
+                ListView1.Clear()
                 AddColumns()
                 AddRows()
             End If

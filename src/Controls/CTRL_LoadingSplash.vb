@@ -123,6 +123,7 @@ Public Class CTRL_LoadingSplash
             _val = 100
         End If
         ProgressBarControl1.EditValue = _val
+        _ProgressValue = _val
     End Sub
 
     Public Sub CalculateCenter()

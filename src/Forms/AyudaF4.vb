@@ -49,9 +49,10 @@ Public Class AyudaF4
     Private Sub AyudaF4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' With no rows, the form closes before anything is bound and RowSelected stays Nothing.
+        ' It closes as Cancel rather than being disposed, so the caller's ShowDialog returns.
         If tabla.Rows.Count = 0 Then
             MessageBox.Show("No se encontraron resultados.", "Evrera.Net", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Me.Dispose()
+            Me.DialogResult = DialogResult.Cancel
             Exit Sub
         End If
 

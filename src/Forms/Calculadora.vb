@@ -14,8 +14,8 @@ Public Class Calculadora
     ''' </summary>
     Dim PrimerNumeroInsertado As Boolean
     ''' <summary>
-    ''' True once PrimerNumero holds a stored operand. The next operator press then combines instead
-    ''' of storing.
+    ''' True once PrimerNumero holds a stored operand. The next operator press then applies the
+    ''' pending operation (UltimaOperacion, as "=" does) instead of storing.
     ''' </summary>
     Dim OtroNumero As Boolean
     Dim UltimaOperacion As Char
@@ -37,12 +37,13 @@ Public Class Calculadora
     ''' <summary>
     ''' Shows the dialog modally and writes the result back only if OK was pressed and obj's type is
     ''' exactly TextBox (a subclass does not match). The new TextBox exists only for that type
-    ''' comparison and is disposed at the end.
+    ''' comparison and is disposed at the end. Returns the result if OK was pressed, else 0.
     ''' </summary>
     Public Function Calcula_(Optional obj As Object = Nothing) As Double
         Dim objTextbox As New TextBox
         Dim R As Double
         Me.ShowDialog()
+        If Me.ButonOKPressed Then R = Me.Resultado_
         If obj IsNot Nothing Then
             If obj.GetType() Is objTextbox.GetType() Then
                 If Me.ButonOKPressed Then
@@ -93,87 +94,44 @@ Public Class Calculadora
         Resultado.SelectionStart = Len(Resultado.Text)
     End Sub
 
-    Private Sub BotonDiv_Click(sender As System.Object, e As System.EventArgs) Handles BotonDiv.Click
-        Me.PrimerNumeroInsertado = True
-        ' The running total stays in PrimerNumero across chained presses. For example, 2 + 3 +
-        ' shows 5 and waits for the next operand.
+    ''' <summary>
+    ''' An operator key first applies the pending operation, as "=" does, and then keeps its own as
+    ''' pending. The running total stays in PrimerNumero across chained presses: 7 * 6 - shows 42
+    ''' and waits for the next operand, 2 + 3 + shows 5. A division by zero shows its message and
+    ''' drops the pending operation; Calculando makes the next digit replace the message.
+    ''' </summary>
+    Private Sub Operador(ByVal Operacion As Char)
         If Me.OtroNumero Then
-            Me.SegundoNumero = Val(Resultado.Text)
-            ' Division by zero shows a message and drops the pending operation. Calculando makes
-            ' the next digit replace the message.
-            If Me.SegundoNumero <> 0 Then
-                Me.PrimerNumero = Me.PrimerNumero / Me.SegundoNumero
-            Else
-                Resultado.Text = am.gs(1897515855)
-                Me.Calculando = True
-                Me.UltimaOperacion = Nothing
-                Me.OtroNumero = False
-                Me.PrimerNumeroInsertado = False
-                Exit Sub
-            End If
-            Resultado.Text = Me.PrimerNumero
+            BotonIgual_Click(Me, EventArgs.Empty)
+            If Me.UltimaOperacion = Nothing Then Exit Sub
         Else
             ' Val reads only up to the first character it cannot parse and returns 0 for an empty
             ' display.
             Me.PrimerNumero = Val(Resultado.Text)
-            Me.OtroNumero = True
         End If
-        Me.UltimaOperacion = "/"c
+        Me.PrimerNumeroInsertado = True
+        Me.OtroNumero = True
+        Me.UltimaOperacion = Operacion
         Me.Calculando = True
         Resultado.Focus()
         'Mover cursor al final
         Resultado.SelectionStart = Len(Resultado.Text)
+    End Sub
+
+    Private Sub BotonDiv_Click(sender As System.Object, e As System.EventArgs) Handles BotonDiv.Click
+        Operador("/"c)
     End Sub
 
     Private Sub BotonMult_Click(sender As System.Object, e As System.EventArgs) Handles BotonMult.Click
-        Me.PrimerNumeroInsertado = True
-        If Me.OtroNumero Then
-            Me.SegundoNumero = Val(Resultado.Text)
-            Me.PrimerNumero = Me.PrimerNumero * Me.SegundoNumero
-            Resultado.Text = Me.PrimerNumero
-        Else
-            Me.PrimerNumero = Val(Resultado.Text)
-            Me.OtroNumero = True
-        End If
-        Me.UltimaOperacion = "*"c
-        Me.Calculando = True
-        Resultado.Focus()
-        'Mover cursor al final
-        Resultado.SelectionStart = Len(Resultado.Text)
+        Operador("*"c)
     End Sub
 
     Private Sub BotonResta_Click(sender As System.Object, e As System.EventArgs) Handles BotonResta.Click
-        Me.PrimerNumeroInsertado = True
-        If Me.OtroNumero Then
-            Me.SegundoNumero = Val(Resultado.Text)
-            Me.PrimerNumero = Me.PrimerNumero - Me.SegundoNumero
-            Resultado.Text = Me.PrimerNumero
-        Else
-            Me.PrimerNumero = Val(Resultado.Text)
-            Me.OtroNumero = True
-        End If
-        Me.UltimaOperacion = "-"c
-        Me.Calculando = True
-        Resultado.Focus()
-        'Mover cursor al final
-        Resultado.SelectionStart = Len(Resultado.Text)
+        Operador("-"c)
     End Sub
 
     Private Sub BotonSuma_Click(sender As System.Object, e As System.EventArgs) Handles BotonSuma.Click
-        Me.PrimerNumeroInsertado = True
-        If Me.OtroNumero Then
-            Me.SegundoNumero = Val(Resultado.Text)
-            Me.PrimerNumero = Me.PrimerNumero + Me.SegundoNumero
-            Resultado.Text = Me.PrimerNumero
-        Else
-            Me.PrimerNumero = Val(Resultado.Text)
-            Me.OtroNumero = True
-        End If
-        Me.UltimaOperacion = "+"c
-        Me.Calculando = True
-        Resultado.Focus()
-        'Mover cursor al final
-        Resultado.SelectionStart = Len(Resultado.Text)
+        Operador("+"c)
     End Sub
 
     ''' <summary>
@@ -201,6 +159,7 @@ Public Class Calculadora
                     Me.OtroNumero = False
                     Me.PrimerNumero = 0
                     Me.SegundoNumero = 0
+                    Me.UltimaOperacion = Nothing
                     Resultado.Text = am.gs(1897515855)
                     Me.Calculando = True
                     Exit Sub

@@ -95,6 +95,15 @@ Public Class ayudaMultiple
 
     End Sub
 
+    ''' <summary>
+    ''' Marcar todo (btnSeleccionar) ticks every item and Desmarcar todo (btnCancelar) unticks them.
+    ''' </summary>
+    Private Sub btnSeleccionar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSeleccionar.Click, btnCancelar.Click
+        For i As Integer = 0 To clbLista.Items.Count - 1
+            clbLista.SetItemChecked(i, sender Is btnSeleccionar)
+        Next
+    End Sub
+
     Private Sub btnAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAceptar.Click
         Dim item As Integer = 0
         Dim indice As Object
