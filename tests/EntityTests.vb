@@ -54,6 +54,19 @@ Public Class EntityTests
     End Sub
 
     <Fact>
+    Public Sub EntityXmlKeepsTwoTypesInOneFile()
+        Dim dir = FileTests.NewDir()
+        Dim first As Object = Sample()
+        Call New CLS_EntityObject.EntityXml("Parametros", dir, Nothing, Nothing).Load(first)
+        Dim second As Object = New Producto With {.Clave = "A1", .Precio = 2.5D}
+        Call New CLS_EntityObject.EntityXml("Parametros", dir, Nothing, Nothing).Load(second)
+        Dim loaded As Object = New Producto()
+        Call New CLS_EntityObject.EntityXml("Parametros", dir, Nothing, Nothing).Load(loaded)
+        Assert.Equal("A1", CType(loaded, Producto).Clave)
+        Assert.Equal(2.5D, CType(loaded, Producto).Precio)
+    End Sub
+
+    <Fact>
     Public Sub ReflectionCopiesObjectsAndReadsConstants()
         Dim copy = CType(CLS_Reflection.CopyPropertyValues(Sample()), Ajustes)
         AssertSame(Sample(), copy)

@@ -79,6 +79,15 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub LandscapeImagesShrinkToTheDesiredWidth()
+        Dim target = Path.Combine(NewDir(), "ancho.jpg")
+        Assert.True(CLS_Image.ShrinkImage(New Bitmap(1200, 600), target, 300, 300))
+        Using img = Image.FromFile(target)
+            Assert.Equal(New Size(300, 150), img.Size)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub JsonRoundTrips()
         Dim json = CLS_Json.SerializeObject(New Producto With {.Clave = "A1", .Precio = 12.5D})
         Assert.Equal("{""Clave"":""A1"",""Precio"":12.5}", json)
@@ -106,6 +115,11 @@ Public Class FileTests
         Dim back = CType(CLS_Xml.DeserializeXmlIntoObject(serialized, GetType(Producto)), Producto)
         Assert.Equal("B2", back.Clave)
         Assert.Equal(3D, back.Precio)
+    End Sub
+
+    <Fact>
+    Public Sub XmlEscapeEscapesTheAmpersand()
+        Assert.Equal("A &amp; B &lt;c&gt;", CLS_Xml.XMLScape("A & B <c>"))
     End Sub
 
     <Fact>

@@ -20,6 +20,12 @@ Public Class TextRulesTests
     End Sub
 
     <Fact>
+    Public Sub OneMillionAndOneBillionAreWrittenWithUn()
+        Assert.Equal("un millón", CLS_Numeric.Num2Text(1000000))
+        Assert.Equal("un billón", CLS_Numeric.Num2Text(1000000000000))
+    End Sub
+
+    <Fact>
     Public Sub NumericHelpersFollowTheirRules()
         Dim formats = CLS_Numeric.GetFormatStringTable()
         Assert.Equal({"N0", "N", "N4", "C"}, formats.Rows.Cast(Of Global.LORVAVEX.EVRERA.Data.GeneralTables.ValueDescriptionDataTableRow)().Select(Function(r) r.Value))
@@ -75,6 +81,12 @@ Public Class TextRulesTests
         Assert.False(CLS_RegEx.FileNameIsValid("a?b"))
         Assert.False(CLS_RegEx.FileNameIsValid("?ab"))
         Assert.Equal("Jose Nandu", CLS_RegEx.CleanDiacritics("José Ñandú"))
+    End Sub
+
+    <Fact>
+    Public Sub RfcRefusesAComma()
+        Assert.False(CLS_RegEx.IsRFCValid("GO,E561231GR8"))
+        Assert.True(CLS_RegEx.IsRFCValid("ÑO&E561231GR8"))
     End Sub
 
     <Fact>

@@ -265,8 +265,8 @@ Public Class CLS_EntityObject
 
                     If ds IsNot Nothing Then
                         If (ds.Tables.Count > 0 AndAlso ds.Tables.Contains(Me._tableName) AndAlso ds.Tables(Me._tableName).Rows.Count > 0) Then
-                            ' Reads the first row of the first table in the file.
-                            Me._entityObjectHelper.FillEntityObject(EntityObject, ds.Tables(0).Rows(0))
+                            ' Reads the first row of this object's table in the file.
+                            Me._entityObjectHelper.FillEntityObject(EntityObject, ds.Tables(Me._tableName).Rows(0))
                         Else
                             'Si aún no existe, escribe Objeto al XML
                             Me.PopulateDataSet(EntityObject, ds)

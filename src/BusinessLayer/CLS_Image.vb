@@ -85,10 +85,13 @@ Namespace BusinessLayer
                 ResizeWidth = False
 
                 ' Portrait images, or images narrower than DesiredWidth and taller than
-                ' DesiredHeight, are scaled to DesiredHeight. Anything else keeps its size.
+                ' DesiredHeight, are scaled to DesiredHeight; other images wider than DesiredWidth
+                ' are scaled to DesiredWidth. Anything else keeps its size.
                 If SourceBitmap.Height > SourceBitmap.Width Then
                     ResizeHeight = False
                     ResizeWidth = True
+                ElseIf SourceBitmap.Width > DesiredWidth Then
+                    ResizeHeight = True
                 End If
 
                 If SourceBitmap.Width < DesiredWidth Then

@@ -105,8 +105,7 @@ Public Class CLS_Numeric
                     ' quinientos", while 3000 stops at "tres mil".
                     If value Mod 1000 Then Num2Text = Num2Text & " " & Num2Text(value Mod 1000)
                 Case 1000000
-                    ' Exactly one million gives "millón" with no leading "un".
-                    Num2Text = "millón"
+                    Num2Text = "un millón"
                 Case Is < 2000000
                     Num2Text = "un millón " & Num2Text(value Mod 1000000)
                 Case Is < 1000000000000
@@ -118,7 +117,7 @@ Public Class CLS_Numeric
                     End If
                 ' A billón here is 10^12.
                 Case 1000000000000
-                    Num2Text = "billón"
+                    Num2Text = "un billón"
                 Case Is < 2000000000000
                     Num2Text = "un billón " & Num2Text(CLng(value - Int(value / 1000000000000.0#) * 1000000000000.0#))
                 Case Else

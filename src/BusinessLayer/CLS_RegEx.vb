@@ -15,7 +15,7 @@ Public Class CLS_RegEx
                 ' A match on any one alternative is enough. For example, "ABCD123456XYZ" matches
                 ' the form of 4 letters, 6 digits and 3 characters, and "ABCD123456" matches the
                 ' bare form.
-                Dim iPattern As String = "^[A-Z]{4}[0-9]{6}[A-Z]{2}[1-9]{1}$|^[A-Z]{4}[0-9]{6}[A-Z1-9]{3}$|^[A-Z]{4}[0-9]{6}[A-Z]{2}$|^[A-Z]{4}[0-9]{6}$|^[A-Z,Ñ,&]{3,4}(\d{6}){1}?[A-Z0-9]{2,3}?$|^(XEXX)(\d{6}){1}?[XEX0-9]{2,3}?$"
+                Dim iPattern As String = "^[A-Z]{4}[0-9]{6}[A-Z]{2}[1-9]{1}$|^[A-Z]{4}[0-9]{6}[A-Z1-9]{3}$|^[A-Z]{4}[0-9]{6}[A-Z]{2}$|^[A-Z]{4}[0-9]{6}$|^[A-ZÑ&]{3,4}(\d{6}){1}?[A-Z0-9]{2,3}?$|^(XEXX)(\d{6}){1}?[XEX0-9]{2,3}?$"
                 If Not System.Text.RegularExpressions.Regex.Match(Value.Trim, iPattern).Success Then Return False
             End If
             Return True

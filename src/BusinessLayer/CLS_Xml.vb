@@ -158,10 +158,12 @@ Namespace BusinessLayer
             Dim escStr As New StringBuilder
             Dim escStrAux As String = String.Empty
 
-            ' A Nothing input throws. Only <, > and the double quote are replaced; every other
+            ' A Nothing input throws. Only &, <, > and the double quote are replaced; every other
             ' character is copied unchanged.
             For Each ch As Char In XMLString
-                If String.Compare(ch, "<") = 0 Then
+                If String.Compare(ch, "&") = 0 Then
+                    escStrAux = "&amp;"
+                ElseIf String.Compare(ch, "<") = 0 Then
                     escStrAux = "&lt;"
                 Else
                     If String.Compare(ch, ">") = 0 Then
