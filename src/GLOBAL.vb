@@ -11,6 +11,9 @@ Public Module [GLOBAL]
     Public SateliteProductVersion As String = "Satelite 8.2"
     Public SateliteProductName As String = "Satelite"
 
+    ' No beforefieldinit with a shared constructor: Mono, like .NET Framework, initialises at first use.
+    Sub New()
+    End Sub
 
     Private eExistsDbMinetra As CLS_ENUMERATORS.eBoolean = CLS_ENUMERATORS.eBoolean.NONE
     Public Property ConnectionExistsDbMinetra() As CLS_ENUMERATORS.eBoolean

@@ -4,8 +4,8 @@ Imports LORVAVEX.EVRERA.BusinessLayer
 Imports LORVAVEX.EVRERA.EntityObjects
 
 ' E-mail through Debian's SMTP sink (aiosmtpd keeping a maildir), the SendGrid stand-in's local
-' API and the Outlook stand-in's outbox, all started by run.sh. CLS_Email's routed sends choose
-' their route through [GLOBAL], which cannot initialise, so SMTP is sent through CLS_EmailSMTP_BAL.
+' API and the Outlook stand-in's outbox, all started by run.sh. CLS_Email's routed sends read the
+' route from [GLOBAL], which cannot initialise, so they fall back to SMTP with the caller's server.
 Public Class MailTests
     Private Shared ReadOnly Port As Integer = CInt(Environment.GetEnvironmentVariable("LORVAVEX_SMTP_PORT"))
 
@@ -97,6 +97,24 @@ Public Class MailTests
         Assert.Equal("Must provide a smtp server ipadress or name", Assert.ThrowsAny(Of Exception)(Function() mailer.SendEmailMessage(info)).Message)
         info.SmtpServer = "127.0.0.1" : info.ReceiverList = New StringCollection()
         Assert.Equal("Must provide one or more receiver email address", Assert.ThrowsAny(Of Exception)(Function() mailer.IsValidForSend(info)).Message)
+    End Sub
+
+    <Fact>
+    Public Sub RoutedSendsFallBackToTheCallersSmtpServer()
+        Dim tag = Guid.NewGuid().ToString("N")
+        Dim attachment = NewAttachment("routed", "nota.txt", "nota " & tag)
+        CLS_Email.SendEmailMessage("127.0.0.1", Port, "", "", "ventas@example.com", "Ventas", New List(Of String) From {"fer@example.com", "gil@example.com"},
+                                   "Lista " & tag, "Hola", False, False, New List(Of String) From {attachment})
+        Dim sent = Maildir("Lista " & tag)
+        Assert.Equal(2, sent.Count)
+        Assert.Single(sent, Function(m) m.Contains("To: gil@example.com"))
+        Assert.All(sent, Sub(m) Assert.Equal("nota " & tag, Part(m, "text/plain; name=nota.txt")))
+
+        CLS_Email.SendNotificationEmail("127.0.0.1", Port, "", "", False, "agenda@example.com", "ana@example.com", "Agenda", "Junta " & tag, "Texto", Now, Now.AddHours(1), "Sala")
+        Assert.Contains("METHOD:REQUEST", Part(Maildir("Junta " & tag).Single(), "text/calendar"))
+        Call New CLS_Email().SendEmailMessage(New CLS_EmailSenderInfo With {.SmtpServer = "127.0.0.1", .SmtpPort = Port, .SmtpLogin = "avisos", .Sender = "avisos@example.com",
+            .DisplayName = "Avisos", .Subject = "Aviso " & tag, .Body = "Texto", .ReceiverList = New StringCollection From {"luis@example.com"}})
+        Assert.Contains("To: luis@example.com", Maildir("Aviso " & tag).Single())
     End Sub
 
     <Fact>
