@@ -50,11 +50,11 @@ Public Class MailTests
     Public Sub SmtpMessageWithCcHtmlAndAttachmentReachesTheSink()
         Dim tag = Guid.NewGuid().ToString("N")
         Dim attachment = NewAttachment("att", "factura.txt", "adjunto " & tag)
-        CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "ventas@example.com", "Ventas", New List(Of String) From {"ana@example.com", "no es correo"},
+        CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "ventas@example.com", "Ventas", New List(Of String) From {"ana@example.com", "no es correo", "gil@example.com"},
                                    "Pedido " & tag, "<p>Hola <b>Ana</b></p>", False, True, New List(Of String) From {attachment, "/no/existe.txt"}, False,
                                    New List(Of String) From {"luis@example.com", "eva@example.com"})
         Dim msg = Maildir(tag).Single()
-        Assert.Contains("To: ana@example.com", msg)
+        Assert.Matches("To: .*ana@example.com.*gil@example.com", msg)
         Assert.Matches("Cc: .*luis@example.com.*eva@example.com", msg)
         Assert.Contains("<p>Hola <b>Ana</b></p>", Part(msg, "text/html"))
         Assert.Contains("factura.txt", msg)

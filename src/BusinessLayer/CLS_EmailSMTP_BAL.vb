@@ -541,8 +541,8 @@ Namespace BusinessLayer
                         Next
                     End If
 
-                    ' Goes to the single-message overload that takes a CC array, so only the first
-                    ' valid To address receives the message, with every valid CC address copied.
+                    ' Goes to the single-message overload that takes a CC array: one message to
+                    ' every valid To address, with every valid CC address copied.
                     Call SendEmailMessage(SMTPServer, SMTPPort, SMTP_Login, SMTP_Pass, strFrom, displayNameFrom, pTo, strSubject, strMessage, HighPriority, UseHTML, pAttach, EnableSSL, pCCTo)
                 Else
                     Throw New Exception("Must provide in all parameters")
@@ -559,12 +559,15 @@ Namespace BusinessLayer
             Try
                 If Not String.IsNullOrEmpty(SmtpServer) Then
                     If SmtpPort > 0 Then
-                        ' Only the first entry becomes the To address; later entries in strTo are
-                        ' not used. An empty array throws IndexOutOfRangeException, which reaches
-                        ' the caller.
+                        ' The message goes out only when the first entry is non-empty; every later
+                        ' non-empty entry is added as a To address too. An empty array throws
+                        ' IndexOutOfRangeException, which reaches the caller.
                         If (Not String.IsNullOrEmpty(strTo(0))) Then
                             'Create a mail message
                             Dim eMail As MailMessage = New MailMessage(New MailAddress(strFrom.Trim, displayNameFrom.Trim), New MailAddress(strTo(0).Trim))
+                            For Each add_to_Item As String In strTo.Skip(1)
+                                If Not String.IsNullOrEmpty(add_to_Item) Then eMail.To.Add(New MailAddress(add_to_Item.Trim))
+                            Next
 
                             'Add the CC address
                             For Each card_strTo As String In strToCC
