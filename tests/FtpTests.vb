@@ -41,8 +41,11 @@ Public Class FtpTests
         Assert.True(CLS_FTP.FileExist(Url & folder & "/a.xml", User, Pass))
         Assert.False(CLS_FTP.FileExist(Url & folder & "/b.xml", User, Pass))
         Assert.False(CLS_FTP.FileExist(Url & folder & "/a.xml", User, "mala"))
+        Assert.True(CLS_FTP.FolderExist(Url & folder, User, Pass))
+        Assert.False(CLS_FTP.FolderExist(Url & folder & "/a.xml", User, Pass))
         Assert.False(CLS_FTP.FolderExist(Url & folder & "/nueva", User, Pass))
 
+        CLS_FTP.CreateFolder(Url & folder & "/nueva", User, Pass)
         CLS_FTP.CreateFolder(Url & folder & "/nueva", User, Pass)
         CLS_FTP.CreateFolderFast(Url & folder & "/rapida", User, Pass)
         Assert.True(Directory.Exists(Path.Combine(Root, folder, "nueva")) And Directory.Exists(Path.Combine(Root, folder, "rapida")))

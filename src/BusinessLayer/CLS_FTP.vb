@@ -71,9 +71,10 @@ Namespace BusinessLayer
             ' such as a malformed URI, is rethrown.
             Dim Result As Boolean = False
             Try
-                Dim request As FtpWebRequest = DirectCast(FtpWebRequest.Create(New Uri(dir)), FtpWebRequest)
+                ' The folder is listed (MDTM, the timestamp, is for files), so a file gives False.
+                Dim request As FtpWebRequest = DirectCast(FtpWebRequest.Create(New Uri(dir.TrimEnd("/"c) & "/")), FtpWebRequest)
                 request.Credentials = New NetworkCredential(UName, PWD)
-                request.Method = WebRequestMethods.Ftp.GetDateTimestamp
+                request.Method = WebRequestMethods.Ftp.ListDirectory
 
                 request.UseBinary = True
                 request.UsePassive = False
