@@ -5,8 +5,9 @@ Imports ClosedXML.Excel
 Imports DevExpress.XtraGrid
 Imports DevExpress.XtraGrid.Views.Grid
 Imports LORVAVEX.EVRERA.BusinessLayer
+Imports NPOI.HSSF.UserModel
 
-' CLS_Excel through the SpreadsheetGear and DevExpress stand-ins and ClosedXML. The ODBC readers
+' CLS_Excel through the SpreadsheetGear and DevExpress stand-ins, ClosedXML and NPOI (.xls). The ODBC readers
 ' (GetCSVFileData, GetCSVFileData69, GetCSVFileData69Local) need Windows' text driver and are not run.
 Public Class ExcelTests
 
@@ -144,8 +145,9 @@ Public Class ExcelTests
         Assert.StartsWith("Error al crear archivo NEW 6.9", Assert.ThrowsAny(Of Exception)(Function() CLS_Excel.GetCSVFile69NewLocal(csv)).Message)
     End Sub
 
-    <Fact>
-    Public Sub GridIsExportedAndItsLayoutRestored()
+    ' Exports Clientes() shown in a grid through CLS_Excel.ExportToExcel, one file a name, and gives the folder.
+    Private Shared Function Exported(ParamArray names As String()) As String
+        Dim folder = Dir()
         Using form As New Form()
             Dim grid As New GridControl With {.Dock = DockStyle.Fill}
             Dim view As New GridView()
@@ -160,8 +162,7 @@ Public Class ExcelTests
             ' A message box would follow the export if a program opened the file; close it.
             Dim closer As New Timer With {.Interval = 200, .Enabled = True}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot form).ToList().ForEach(Sub(f) f.Close())
-            Dim folder = Dir()
-            For Each name In {"grid.xlsx", "grid.csv"}
+            For Each name In names
                 Dim ex = Record.Exception(Sub() CLS_Excel.ExportToExcel(Path.Combine(folder, name), Nothing, New GridView(), grid, False))
                 ' Opening the file needs a program for it; without one Mono's Process.Start refuses.
                 If ex IsNot Nothing Then Assert.IsType(Of System.ComponentModel.Win32Exception)(ex)
@@ -169,10 +170,51 @@ Public Class ExcelTests
                 Assert.True(view.OptionsView.ColumnAutoWidth)
             Next
             closer.Dispose()
-            Dim back = CLS_Excel.GetExcelDataXLSX(Path.Combine(folder, "grid.xlsx")).Tables(0)
-            Assert.Equal({"Clave", "Nombre del cliente", "Saldo"}, back.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
-            Assert.Equal({"0012|Ana|10.50", "0340|Luis|"}, Values(back))
-            Assert.Equal({"Clave,Nombre del cliente,Saldo", "0012,Ana,10.50", "0340,Luis,"}, File.ReadAllLines(Path.Combine(folder, "grid.csv")))
+        End Using
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub GridIsExportedAndItsLayoutRestored()
+        Dim folder = Exported("grid.xlsx", "grid.csv")
+        Dim back = CLS_Excel.GetExcelDataXLSX(Path.Combine(folder, "grid.xlsx")).Tables(0)
+        Assert.Equal({"Clave", "Nombre del cliente", "Saldo"}, back.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+        Assert.Equal({"0012|Ana|10.50", "0340|Luis|"}, Values(back))
+        Assert.Equal({"Clave,Nombre del cliente,Saldo", "0012,Ana,10.50", "0340,Luis,"}, File.ReadAllLines(Path.Combine(folder, "grid.csv")))
+    End Sub
+
+    <Fact>
+    Public Sub GridExportedToXlsIsReadBack()
+        Dim back = CType(CLS_Excel.GetDataOfExcel(Path.Combine(Exported("grid.xls"), "grid.xls")), DataSet).Tables(0)
+        Assert.Equal({"Clave", "Nombre del cliente", "Saldo"}, back.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+        Assert.Equal({"0012|Ana|10.5", "0340|Luis|"}, Values(back))
+    End Sub
+
+    <Fact>
+    Public Sub XlsBookIsRead()
+        Dim libro = Path.Combine(Dir(), "entregado.xls")
+        Dim wb As New HSSFWorkbook()
+        Dim ws = wb.CreateSheet("Ventas")
+        ws.CreateRow(0).CreateCell(0).SetCellValue("Fecha") : ws.GetRow(0).CreateCell(1).SetCellValue(2024)
+        Dim fecha = ws.CreateRow(1).CreateCell(0)
+        fecha.SetCellValue(New Date(2031, 3, 4)) : fecha.CellStyle = wb.CreateCellStyle()
+        fecha.CellStyle.DataFormat = wb.CreateDataFormat().GetFormat("d/m/yy")
+        ws.GetRow(1).CreateCell(1).SetCellValue("sí")
+        Using fs = File.Create(libro) : wb.Write(fs) : End Using
+        Dim ventas = CType(CLS_Excel.GetDataOfExcel(libro), DataSet).Tables("Ventas")
+        Assert.Equal({"Fecha", "Column-1"}, ventas.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+        Assert.Equal({"04/03/2031|sí"}, Values(ventas))
+    End Sub
+
+    ' ClosedXML's own fit of a column (its font's measure of the texts) is the width the text needs.
+    <Fact>
+    Public Sub XlsxExportColumnsFitTheirText()
+        Using wb As New XLWorkbook(Path.Combine(Exported("grid.xlsx"), "grid.xlsx"))
+            For Each col In wb.Worksheet(1).ColumnsUsed()
+                Dim exported = col.Width
+                Dim fit = col.AdjustToContents().Width
+                Assert.InRange(exported, fit, fit + 4)
+            Next
         End Using
     End Sub
 End Class

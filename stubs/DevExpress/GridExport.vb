@@ -1,7 +1,7 @@
 ' Stand-in for the DevExpress grid export and layout calls that CLS_Excel.ExportToExcel makes
 ' (GridView.ExportToCsv/ExportToXlsx/ExportToXls with their options, OptionsPrint, BorderStyle,
 ' SaveLayoutToStream/RestoreLayoutFromStream). The .xlsx file is written through ClosedXML, the
-' .csv file directly; ClosedXML writes no .xls (BIFF) files, so ExportToXls says so.
+' .xls file from the same ClosedXML workbook through NPOI (Xls.vb), the .csv file directly.
 Imports System.Xml.Linq
 Imports ClosedXML.Excel
 Imports DevExpress.XtraEditors.Controls
@@ -128,6 +128,11 @@ Namespace XtraGrid.Views.Grid
         End Sub
 
         Public Sub ExportToXlsx(filePath As String, options As XlsxExportOptionsEx)
+            Export(filePath, options IsNot Nothing AndAlso options.TextExportMode = TextExportMode.Text, False)
+        End Sub
+
+        ''' <summary>Writes the header, rows and footer as one sheet, as .xlsx or (asXls) .xls; asText writes each value as the grid shows it.</summary>
+        Private Sub Export(filePath As String, asText As Boolean, asXls As Boolean)
             Using book As New XLWorkbook()
                 Dim ws = book.Worksheets.Add("Sheet")
                 For i = 0 To Columns.Count - 1
@@ -138,7 +143,7 @@ Namespace XtraGrid.Views.Grid
                 Dim r = 2
                 For Each row In ExportRows()
                     For i = 0 To Columns.Count - 1
-                        If options IsNot Nothing AndAlso options.TextExportMode = TextExportMode.Text Then
+                        If asText Then
                             ws.Cell(r, i + 1).Value = DisplayText(Columns(i), row(i))
                         Else
                             ws.Cell(r, i + 1).Value = If(row(i) Is Nothing OrElse TypeOf row(i) Is DBNull, Blank.Value, XLCellValue.FromObject(row(i)))
@@ -151,12 +156,12 @@ Namespace XtraGrid.Views.Grid
                         If Columns(i).Summary.Count > 0 Then ws.Cell(r, i + 1).Value = String.Join("  ", Columns(i).Summary.Select(Function(s) s.GetDisplayText()))
                     Next
                 End If
-                book.SaveAs(filePath)
+                If asXls Then Xls.Save(book, filePath) Else book.SaveAs(filePath)
             End Using
         End Sub
 
         Public Sub ExportToXls(filePath As String, options As XlsExportOptionsEx)
-            Throw New NotSupportedException("The .xls (BIFF) format cannot be written here; export to .xlsx or .csv.")
+            Export(filePath, options IsNot Nothing AndAlso options.TextExportMode = TextExportMode.Text, True)
         End Sub
 
         ''' <summary>Saves the columns (field, caption, width) and the column auto-width option as XML.</summary>

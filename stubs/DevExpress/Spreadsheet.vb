@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.Spreadsheet (the workbook CLS_Excel.GetDataOfExcel reads), handing on to
-' ClosedXML: it loads .xlsx documents (ClosedXML reads no .xls and says so) and gives the sheets,
+' ClosedXML: it loads .xlsx documents (.xls ones through NPOI, Xls.vb) and gives the sheets,
 ' their last used row and column, and each cell's value. Indexes are zero-based as in DevExpress.
 Imports ClosedXML.Excel
 
@@ -18,9 +18,9 @@ Namespace Spreadsheet
         Public ReadOnly Property Worksheets As New WorksheetCollection
 
         Public Sub LoadDocument(stream As IO.Stream, format As DocumentFormat)
-            If format <> DocumentFormat.Xlsx Then Throw New NotSupportedException(String.Format("The {0} format cannot be read here; only Xlsx.", format))
+            If format = DocumentFormat.Undefined Then Throw New NotSupportedException("The document's format must be given: Xlsx or Xls.")
             Dispose()
-            _book = New XLWorkbook(stream)
+            _book = If(format = DocumentFormat.Xls, Xls.Load(stream), New XLWorkbook(stream))
             Worksheets.Clear()
             For Each ws In _book.Worksheets
                 Worksheets.Add(New Worksheet(ws))

@@ -350,10 +350,13 @@ Namespace XtraGrid.Columns
             End Set
         End Property
 
-        ''' <summary>Sets the width that shows the header and every value whole.</summary>
+        ''' <summary>Sets the width that shows the header and every value whole, measured with the grid's font.</summary>
         Public Sub BestFit()
             If Bound Is Nothing Then Return
-            Width = Bound.GetPreferredWidth(DataGridViewAutoSizeColumnMode.AllCells, True)
+            Dim grid = Bound.DataGridView
+            Dim texts = grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells(Bound.Index).FormattedValue))
+            ' 10 px more leave room for the cell's border and margins.
+            Width = texts.Concat({Bound.HeaderText}).Max(Function(t) TextRenderer.MeasureText(t, grid.Font).Width) + 10
         End Sub
 
         ''' <summary>Makes the DataGridView column when the view has a grid.</summary>
