@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft SQL Server (see Program.vb): runs T-SQL statements against the SQLite
-' file of the current database (Mono.Data.Sqlite): variables, IF/WHILE, transactions, EXEC,
+' file of the current database (Mono.Data.Sqlite): variables and table variables, IF/WHILE, transactions, EXEC,
 ' stored procedures kept in the table __procedures of each database file, and SQL Server's
 ' errors for SQLite's.
 Imports System.IO
@@ -27,6 +27,7 @@ Friend Class Variable
     Public Name As String
     Public Type As TdsType
     Public Value As Object = DBNull.Value
+    Public Table As String ' a table variable: its SQLite temp table
 End Class
 
 Friend Class Scope
@@ -254,7 +255,15 @@ Partial Friend Class Session
             Dim eq = item.FindIndex(Function(x) x.Is_("="))
             Dim typeToks = item.GetRange(1, If(eq < 0, item.Count, eq) - 1)
             If typeToks.Count > 0 AndAlso typeToks(0).IsWord("AS") Then typeToks.RemoveAt(0)
-            If typeToks.Count > 0 AndAlso typeToks(0).IsWord("TABLE", "CURSOR") Then Throw New SqlErr(50000, "Table variables and cursors are not supported by this server.")
+            If typeToks.Count > 0 AndAlso typeToks(0).IsWord("CURSOR") Then Throw New SqlErr(50000, "Cursors are not supported by this server.")
+            If typeToks.Count > 0 AndAlso typeToks(0).IsWord("TABLE") Then
+                ' DECLARE @t TABLE (...) -> a temp table of this batch level, made anew at each DECLARE
+                Dim tv As New Variable With {.Name = item(0).Text, .Table = """" & item(0).Text & "#" & scope.Depth & """"}
+                Exec("DROP TABLE IF EXISTS temp." & tv.Table)
+                Run(Words("CREATE TABLE temp." & tv.Table).Concat(typeToks.Skip(1)).ToList(), scope, Nothing)
+                scope.Vars(tv.Name) = tv
+                Continue For
+            End If
             Dim v As New Variable With {.Name = item(0).Text, .Type = TdsType.FromDeclared(Join(typeToks))}
             scope.Vars(v.Name) = v
             If eq >= 0 Then Assign(v, Scalar(item.GetRange(eq + 1, item.Count - eq - 1), scope))
@@ -374,15 +383,19 @@ Partial Friend Class Session
     Private Function Run(src As List(Of Tok), scope As Scope, ByRef changes As Long) As ResultSet
         Dim t = Translate(src, LastRowCount, TranCount)
         Using cmd = Db.CreateCommand()
-            cmd.CommandText = Join(t)
             cmd.CommandTimeout = 30
             Dim bound As New HashSet(Of String)(StringComparer.Ordinal)
-            For Each k In t
-                If k.Kind = TokKind.Var AndAlso Not k.Text.StartsWith("@@") AndAlso bound.Add(k.Text) Then
-                    Dim v = GetVar(k.Text, scope)
-                    cmd.Parameters.Add(New SqliteParameter(k.Text, ForSqlite(v.Value)))
+            For j = 0 To t.Count - 1
+                If t(j).Kind = TokKind.Var AndAlso Not t(j).Text.StartsWith("@@") Then
+                    Dim v = GetVar(t(j).Text, scope)
+                    If v.Table IsNot Nothing Then
+                        t(j) = MakeTok(TokKind.Quoted, v.Table)
+                    ElseIf bound.Add(t(j).Text) Then
+                        cmd.Parameters.Add(New SqliteParameter(t(j).Text, ForSqlite(v.Value)))
+                    End If
                 End If
             Next
+            cmd.CommandText = Join(t)
             Using rdr = cmd.ExecuteReader()
                 If rdr.FieldCount = 0 Then
                     changes = rdr.RecordsAffected

@@ -1,6 +1,7 @@
 ' Stand-in for Microsoft SQL Server (see Program.vb): reads T-SQL text into statements and
-' rewrites the parts SQLite lacks (TOP n, GETDATE(), ISNULL, IDENTITY(1,1), SCOPE_IDENTITY(),
-' N'' literals, the dbo. prefix, table hints) into SQLite's dialect.
+' rewrites the parts SQLite lacks (TOP n, GETDATE(), ISNULL, CONCAT, IDENTITY(1,1), SCOPE_IDENTITY(),
+' N'' literals, the dbo. prefix, table hints, select items alias = expr, DELETE alias FROM ... JOIN)
+' into SQLite's dialect.
 Imports System.Text
 
 Friend Enum TokKind
@@ -231,7 +232,7 @@ Friend Module TSql
                 If tk.IsWord("CASE") Then caseDepth += 1
                 If tk.IsWord("END") AndAlso caseDepth > 0 Then caseDepth -= 1
                 If depth = 0 AndAlso tk.IsWord("SET") Then seenSet = True
-                If tk.IsWord("VALUES") Then seenValues = True
+                If tk.IsWord("VALUES") OrElse (depth = 0 AndAlso tk.IsWord("SELECT")) Then seenValues = True ' an INSERT's rows began: a later SELECT starts anew
                 If firstWord Is Nothing Then firstWord = tk.Upper
                 res.Add(tk)
                 I += 1
@@ -250,7 +251,7 @@ Friend Module TSql
                 Case "SELECT"
                     If prev.IsWord("UNION", "ALL", "EXCEPT", "INTERSECT", "AS") Then Return False
                     If first = "INSERT" AndAlso Not seenValues Then Return False
-                    If first = "WITH" OrElse first = "CREATE" OrElse first = "ALTER" OrElse first = "DECLARE" Then Return False
+                    If first = "WITH" OrElse first = "CREATE" OrElse first = "ALTER" OrElse (first = "DECLARE" AndAlso prev.IsWord("FOR")) Then Return False
                 Case "SET"
                     If first = "UPDATE" AndAlso Not seenSet Then Return False
                 Case "DELETE", "UPDATE", "INSERT"
@@ -297,6 +298,7 @@ Friend Module TSql
     ''' </summary>
     Public Function Translate(src As List(Of Tok), rowCount As Long, tranCount As Integer) As List(Of Tok)
         Dim t As New List(Of Tok)(src)
+        SelectAliases(t)
         Dim limits As New List(Of KeyValuePair(Of Integer, String)) ' (insert position marker, "LIMIT n")
         Dim i = 0
         Dim isCreateTable = t.Count > 1 AndAlso t(0).IsWord("CREATE") AndAlso t(1).IsWord("TABLE")
@@ -342,6 +344,17 @@ Friend Module TSql
                         End If
                     Case "ISNULL" : t(i) = MakeTok(TokKind.Word, "IFNULL")
                     Case "LEN" : t(i) = MakeTok(TokKind.Word, "LENGTH")
+                    Case "CONCAT"
+                        ' CONCAT(a, b) -> (IFNULL(a,'')||IFNULL(b,'')): NULL joins as ''
+                        Dim e = CloseOf(t, i + 1)
+                        Dim r = New List(Of Tok) From {MakeTok(TokKind.Punct, "(")}
+                        For Each arg In SplitTop(t.GetRange(i + 2, e - i - 2))
+                            If r.Count > 1 Then r.Add(MakeTok(TokKind.Punct, "||"))
+                            r.AddRange(Words("IFNULL(")) : r.AddRange(arg) : r.AddRange(Words(",'')"))
+                        Next
+                        r.Add(MakeTok(TokKind.Punct, ")"))
+                        t.RemoveRange(i, e - i + 1)
+                        t.InsertRange(i, r)
                     Case "NEWID" : t(i) = MakeTok(TokKind.Word, "lower(hex(randomblob(4))||'-'||hex(randomblob(2))||'-'||hex(randomblob(2))||'-'||hex(randomblob(2))||'-'||hex(randomblob(6)))") : t.RemoveRange(i + 1, 2)
                     Case "IDENTITY"
                         If isCreateTable Then TranslateIdentity(t, i) : Continue While
@@ -396,8 +409,85 @@ Friend Module TSql
             End If
             i += 1
         End While
+        If t.Count > 3 AndAlso t(0).IsWord("DELETE") AndAlso t(2).IsWord("FROM") Then DeleteFromJoin(t)
         Return t
     End Function
+
+    ''' <summary>The index of the ')' that closes the '(' at open.</summary>
+    Private Function CloseOf(t As List(Of Tok), open As Integer) As Integer
+        Dim level = 0
+        For j = open To t.Count - 1
+            If t(j).Is_("(") Then level += 1
+            If t(j).Is_(")") Then level -= 1
+            If level = 0 Then Return j
+        Next
+        Throw New SqlSyntaxError("Incorrect syntax near '" & t(open).Text & "'.")
+    End Function
+
+    ''' <summary>
+    ''' Select items written alias = expr (alias a name or [name]) become expr AS alias, in every
+    ''' SELECT's list (after DISTINCT/ALL and TOP n).
+    ''' </summary>
+    Private Sub SelectAliases(t As List(Of Tok))
+        Dim i = 0
+        While i < t.Count
+            If t(i).IsWord("SELECT") Then
+                Dim s = i + 1
+                While s < t.Count AndAlso t(s).IsWord("DISTINCT", "ALL") : s += 1 : End While
+                If s + 1 < t.Count AndAlso t(s).IsWord("TOP") Then s = If(t(s + 1).Is_("("), CloseOf(t, s + 1), s + 1) + 1
+                While s < t.Count AndAlso t(s).IsWord("PERCENT", "WITH", "TIES") : s += 1 : End While
+                ' the list ends at FROM/INTO/WHERE... of its level, or the ')' closing it
+                Dim e = s
+                Dim level = 0
+                While e < t.Count AndAlso Not (level = 0 AndAlso t(e).IsWord("FROM", "INTO", "WHERE", "GROUP", "HAVING", "ORDER", "UNION", "EXCEPT", "INTERSECT"))
+                    If t(e).Is_("(") Then level += 1
+                    If t(e).Is_(")") Then level -= 1
+                    If level < 0 Then Exit While
+                    e += 1
+                End While
+                Dim list As New List(Of Tok)
+                For Each item In SplitTop(t.GetRange(s, e - s))
+                    If list.Count > 0 Then list.Add(MakeTok(TokKind.Punct, ","))
+                    If item.Count > 2 AndAlso (item(0).Kind = TokKind.Word OrElse item(0).Kind = TokKind.Quoted) AndAlso item(1).Is_("=") Then
+                        list.AddRange(item.Skip(2)) : list.Add(MakeTok(TokKind.Word, "AS")) : list.Add(item(0))
+                    Else
+                        list.AddRange(item)
+                    End If
+                Next
+                t.RemoveRange(s, e - s)
+                t.InsertRange(s, list)
+            End If
+            i += 1
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' DELETE target FROM table [AS] alias JOIN ... WHERE ... (target the alias or the table) becomes
+    ''' DELETE FROM table WHERE rowid IN (SELECT target.rowid FROM table [AS] alias JOIN ... WHERE ...).
+    ''' </summary>
+    Private Sub DeleteFromJoin(t As List(Of Tok))
+        Dim target = t(1).Name
+        ' its first mention in the FROM clause that is not part of a dotted name
+        Dim j = Enumerable.Range(3, t.Count - 3).FirstOrDefault(Function(x) (t(x).Kind = TokKind.Word OrElse t(x).Kind = TokKind.Quoted) AndAlso
+            t(x).Name.Equals(target, StringComparison.OrdinalIgnoreCase) AndAlso Not t(x - 1).Is_(".") AndAlso Not (x + 1 < t.Count AndAlso t(x + 1).Is_(".")))
+        If j = 0 Then Throw New SqlSyntaxError("The object name '" & target & "' is not found in the FROM clause.")
+        Dim table = t(j)
+        Dim ref = t(j)
+        If Not t(j - 1).IsWord("FROM", "JOIN") Then
+            table = t(If(t(j - 1).IsWord("AS"), j - 2, j - 1)) ' target is the alias
+        ElseIf j + 1 < t.Count AndAlso (t(j + 1).Kind = TokKind.Word OrElse t(j + 1).Kind = TokKind.Quoted) AndAlso Not t(j + 1).IsWord("ON", "INNER", "LEFT", "RIGHT", "FULL", "CROSS", "OUTER", "JOIN", "WHERE") Then
+            ref = t(If(t(j + 1).IsWord("AS"), j + 2, j + 1)) ' target is the table; its alias names it
+        End If
+        Dim res = Words("DELETE FROM")
+        res.Add(table)
+        res.AddRange(Words("WHERE rowid IN (SELECT"))
+        res.Add(ref)
+        res.AddRange(Words(".rowid"))
+        res.AddRange(t.GetRange(2, t.Count - 2))
+        res.Add(MakeTok(TokKind.Punct, ")"))
+        t.Clear()
+        t.AddRange(res)
+    End Sub
 
     Private Function Depth(t As List(Of Tok), at As Integer) As Integer
         Dim d = 0
