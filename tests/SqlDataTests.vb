@@ -31,6 +31,16 @@ Public Class SqlDataTests
     End Sub
 
     <Fact>
+    Public Sub Command_of_a_query_runs_on_the_objects_connection()
+        Dim cs = NewDatabase("CREATE TABLE Monedas (Id int PRIMARY KEY, Clave nvarchar(3))", "INSERT INTO Monedas VALUES (1, N'MXN')")
+        Dim data As New CLS_SQL_DATA(cs)
+        data.SetCommand_("SELECT Clave FROM Monedas WHERE Id = 1")
+        data.Connection.Open()
+        Assert.Equal("MXN", CStr(data.Command.ExecuteScalar()))
+        data.Connection.Close()
+    End Sub
+
+    <Fact>
     Public Sub Server_settings_file_row_gives_the_connection()
         Dim cs = NewDatabase("CREATE TABLE Sucursales (Id int PRIMARY KEY, Nombre nvarchar(20))", "INSERT INTO Sucursales VALUES (1, N'Centro')")
         Dim db = New SqlConnectionStringBuilder(cs).InitialCatalog

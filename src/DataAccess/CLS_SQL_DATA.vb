@@ -82,9 +82,10 @@ Namespace DataAccess
             End Try
         End Sub
         Public Sub SetCommand_(ByVal query As String)
-            If Command Is Nothing Then
+            If Connection Is Nothing Then
                 SetConnection_()
             End If
+            Command = New SqlCommand(query, Connection)
         End Sub
 
     End Class
