@@ -154,6 +154,17 @@ Public Class SqlHelperTests
     End Sub
 
     <Fact>
+    Public Sub Schema_of_a_query_leaves_its_connection_free_for_the_next_command()
+        Dim cs = NewDatabase("CREATE TABLE Bancos (Id int PRIMARY KEY, Nombre nvarchar(30))", "INSERT INTO Bancos VALUES (7, N'Norte')")
+        Using cn As New SqlConnection(cs)
+            cn.Open()
+            Dim schema = SqlHelper.GetSchemaTable("SELECT Id, Nombre FROM Bancos", cn)
+            Assert.Equal({"Id", "Nombre"}, schema.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("ColumnName"))))
+            Assert.Equal("Norte", CStr(SqlHelper.ExecuteDatatable("SELECT Nombre FROM Bancos", cn).Rows(0)(0)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub An_sql_error_reaches_the_caller_as_the_wrapped_exception()
         Dim cs = NewDatabase()
         Dim ex = Assert.Throws(Of Exception)(Function() SqlHelper.ExecuteDatatable("SELECT * FROM NoExiste", cs))

@@ -763,8 +763,7 @@ Public Class SqlHelper
     End Function
 
     Public Shared Function GetSchemaTable(SQLStatement As String, Connection As SqlConnection) As DataTable
-        Using Cmd As New SqlCommand(SQLStatement, Connection)
-            Dim Reader = Cmd.ExecuteReader
+        Using Cmd As New SqlCommand(SQLStatement, Connection), Reader = Cmd.ExecuteReader
             Return Reader.GetSchemaTable()
         End Using
     End Function
