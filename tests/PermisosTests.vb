@@ -151,6 +151,8 @@ Public Class PermisosTests
         Dim p = CLS_PERMISOS.GetPermissions("luis", "VTA", cs)
         Assert.Equal({1, 2, 4}, Flags(p))
         Assert.Equal("3", p.Sistema)
+        ' a login that lacks a module of the catalogue still gets its flags
+        Assert.Equal({1, 4}, Flags(CLS_PERMISOS.GetPermissions("ana", "VTA", cs)))
         ' an unknown system gives no flags
         Assert.Empty(Flags(CLS_PERMISOS.GetPermissions("luis", "XXX", cs)))
     End Sub

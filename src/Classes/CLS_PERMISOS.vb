@@ -415,9 +415,9 @@ Namespace Classes
                 If oPermissions IsNot Nothing Then
                     For Each row As DataRow In oPermissions.Rows
                         ' Each row sets its flag explicitly from ASIGNADO, where 0 becomes False
-                        ' and 1 becomes True. Unassigned entries are therefore written as False,
-                        ' not skipped.
-                        sOperation(row("MODULO")) = row("ASIGNADO")
+                        ' and 1 becomes True. A module without a permission row comes back with
+                        ' MODULO NULL; it is skipped, so its flag stays False.
+                        If Not IsDBNull(row("MODULO")) Then sOperation(row("MODULO")) = row("ASIGNADO")
                     Next
                 End If
             End If
