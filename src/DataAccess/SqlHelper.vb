@@ -33,12 +33,12 @@ Public Class SqlHelper
         If CN IsNot Nothing Then
             vsDatabase = CN.InitialCatalog
         End If
-        If vsDatabase IsNot Nothing Then
-            If CHKConnections.ConnectionEbook.ConnectionString.Contains(vsDatabase) Then
+        If Not String.IsNullOrEmpty(vsDatabase) Then
+            If CHKConnections.ConnectionEbook?.ConnectionString.Contains(vsDatabase) Then
                 Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionEbook, CHKConnections.TransactionEbook)
-            ElseIf CHKConnections.ConnectionEstuder.ConnectionString.Contains(vsDatabase) Then
+            ElseIf CHKConnections.ConnectionEstuder?.ConnectionString.Contains(vsDatabase) Then
                 Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionEstuder, CHKConnections.TransactionEstuder)
-            ElseIf CHKConnections.ConnectionPassword.ConnectionString.Contains(vsDatabase) Then
+            ElseIf CHKConnections.ConnectionPassword?.ConnectionString.Contains(vsDatabase) Then
                 Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionPassword, CHKConnections.TransactionPassword)
             End If
         Else
@@ -46,11 +46,11 @@ Public Class SqlHelper
                 vnStart = ConnectionString.IndexOf(am.gs(1897508048)) + 16
                 vsDataSource = ConnectionString.Substring(vnStart, ConnectionString.IndexOf(am.gs(1897472933), vnStart) - vnStart)
                 If vsDataSource IsNot Nothing Then
-                    If CHKConnections.ConnectionEbook.ConnectionString.Contains(vsDataSource) Then
+                    If CHKConnections.ConnectionEbook?.ConnectionString.Contains(vsDataSource) Then
                         Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionEbook, CHKConnections.TransactionEbook)
-                    ElseIf CHKConnections.ConnectionEstuder.ConnectionString.Contains(vsDataSource) Then
+                    ElseIf CHKConnections.ConnectionEstuder?.ConnectionString.Contains(vsDataSource) Then
                         Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionEstuder, CHKConnections.TransactionEstuder)
-                    ElseIf CHKConnections.ConnectionPassword.ConnectionString.Contains(vsDataSource) Then
+                    ElseIf CHKConnections.ConnectionPassword?.ConnectionString.Contains(vsDataSource) Then
                         Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionPassword, CHKConnections.TransactionPassword)
                     End If
                 End If
@@ -76,11 +76,13 @@ Public Class SqlHelper
             If Not String.IsNullOrEmpty(SelectStatement) AndAlso Not String.IsNullOrEmpty(ConnectionString) Then
                 Dim oDS As New DataTable
 
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(ConnectionString)
-                    If TC IsNot Nothing Then
-                        Return ExecuteDatatable(SelectStatement, TC.Item1, TC.Item2)
-                    End If
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+                If TC IsNot Nothing Then
+                    Using oCmd As New SqlCommand(SelectStatement, TC.Item1, TC.Item2) With {.CommandTimeout = CommandTimeout}, oAdap As New SqlDataAdapter(oCmd)
+                        AddParameters(oCmd, Parameters)
+                        oAdap.Fill(oDS)
+                    End Using
+                    Return oDS
                 Else
                     Dim oConn As New SqlConnection(ConnectionString)
                     Dim oCmd As SqlCommand
@@ -262,11 +264,9 @@ Public Class SqlHelper
                 Throw New ArgumentException(am.gs(1897508672))
             End If
 
-            If CHKConnections IsNot Nothing Then
-                Dim TC = GetCHKConnections(Connectionstring)
-                If TC IsNot Nothing Then
-                    Return ExecuteNonQuery(Query, TC.Item1, TC.Item2, 0)
-                End If
+            Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+            If TC IsNot Nothing Then
+                Return ExecuteNonQuery(Query, TC.Item1, TC.Item2, 0)
             Else
                 Using oConn As New SqlConnection(Connectionstring)
                     oConn.Open()
@@ -306,11 +306,9 @@ Public Class SqlHelper
         Try
             If Not String.IsNullOrEmpty(Query) AndAlso Not String.IsNullOrEmpty(Connectionstring) Then
 
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(Connectionstring)
-                    If TC IsNot Nothing Then
-                        Return ExecuteNonQuery(Query, TC.Item1, TC.Item2, Timeout)
-                    End If
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                If TC IsNot Nothing Then
+                    Return ExecuteNonQuery(Query, TC.Item1, TC.Item2, Timeout)
                 Else
                     Using oConn As New SqlConnection(Connectionstring)
                         oConn.Open()
@@ -334,13 +332,11 @@ Public Class SqlHelper
     Public Shared Function ExecuteNonQuery(cmd As SqlCommand, Connectionstring As String) As Integer
         Try
             If cmd IsNot Nothing Then
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(Connectionstring)
-                    If TC IsNot Nothing Then
-                        cmd.Connection = TC.Item1
-                        cmd.Transaction = TC.Item2
-                        Return cmd.ExecuteNonQuery()
-                    End If
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                If TC IsNot Nothing Then
+                    cmd.Connection = TC.Item1
+                    cmd.Transaction = TC.Item2
+                    Return cmd.ExecuteNonQuery()
                 Else
                     Using oConn As New SqlConnection(Connectionstring)
                         oConn.Open()
@@ -367,11 +363,9 @@ Public Class SqlHelper
     Public Shared Function ExecuteScalar(Query As String, Connectionstring As String, CommandTimeout As Integer) As Object
         Try
             If Not String.IsNullOrEmpty(Query) AndAlso Not String.IsNullOrEmpty(Connectionstring) Then
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(Connectionstring)
-                    If TC IsNot Nothing Then
-                        Return ExecuteScalar(Query, TC.Item1, TC.Item2)
-                    End If
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                If TC IsNot Nothing Then
+                    Return ExecuteScalar(Query, TC.Item1, TC.Item2, CommandTimeout)
                 Else
                     Using oConn As New SqlConnection(Connectionstring)
                         oConn.Open()
@@ -394,13 +388,11 @@ Public Class SqlHelper
     Public Shared Function ExecuteScalar(cmd As SqlCommand, Connectionstring As String) As Object
         Try
             If cmd IsNot Nothing Then
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(Connectionstring)
-                    If TC IsNot Nothing Then
-                        cmd.Connection = TC.Item1
-                        cmd.Transaction = TC.Item2
-                        Return cmd.ExecuteScalar
-                    End If
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                If TC IsNot Nothing Then
+                    cmd.Connection = TC.Item1
+                    cmd.Transaction = TC.Item2
+                    Return cmd.ExecuteScalar
                 Else
                     Using oConn As New SqlConnection(Connectionstring)
                         oConn.Open()
@@ -458,11 +450,9 @@ Public Class SqlHelper
     Public Shared Function ExecuteReader(Query As String, Connectionstring As String, CommandTimeout As Integer) As SqlDataReader
         Try
             If Not String.IsNullOrEmpty(Query) AndAlso Not String.IsNullOrEmpty(Connectionstring) Then
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(Connectionstring)
-                    If TC IsNot Nothing Then
-                        Return ExecuteReader(Query, TC.Item1, TC.Item2)
-                    End If
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                If TC IsNot Nothing Then
+                    Return ExecuteReader(Query, TC.Item1, TC.Item2)
                 Else
                     Dim oConn As New SqlConnection(Connectionstring)
                     oConn.Open()
@@ -543,8 +533,8 @@ Public Class SqlHelper
                 Dim dtResult As New DataTable
                 Dim da As SqlDataAdapter
 
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(ConnectionString)
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+                If TC IsNot Nothing Then
                     da = New SqlDataAdapter(New SqlCommand(SPName, TC.Item1, TC.Item2))
                 Else
                     da = New SqlDataAdapter(SPName, ConnectionString)
@@ -588,8 +578,8 @@ Public Class SqlHelper
                 Dim dtResult As New DataSet
                 Dim da As SqlDataAdapter
 
-                If CHKConnections IsNot Nothing Then
-                    Dim TC = GetCHKConnections(ConnectionString)
+                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+                If TC IsNot Nothing Then
                     da = New SqlDataAdapter(New SqlCommand(SPName, TC.Item1, TC.Item2))
                 Else
                     da = New SqlDataAdapter(SPName, ConnectionString)
@@ -743,15 +733,13 @@ Public Class SqlHelper
     ''' Table
     ''' </remarks>
     Public Shared Function GetSchemaTable(SelectStatement As String, ConnectionString As String) As DataTable
-        If CHKConnections IsNot Nothing Then
-            Dim TC = GetCHKConnections(ConnectionString)
-            If TC IsNot Nothing Then
-                Using cmd As New SqlCommand(SelectStatement, TC.Item1, TC.Item2)
-                    Dim Reader = cmd.ExecuteReader
-                    GetSchemaTable = Reader.GetSchemaTable()
-                    Reader.Close()
-                End Using
-            End If
+        Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+        If TC IsNot Nothing Then
+            Using cmd As New SqlCommand(SelectStatement, TC.Item1, TC.Item2)
+                Dim Reader = cmd.ExecuteReader
+                GetSchemaTable = Reader.GetSchemaTable()
+                Reader.Close()
+            End Using
         Else
             Using Cn As New SqlConnection(ConnectionString)
                 Cn.Open()
