@@ -35,7 +35,7 @@ Namespace DataAccess
                 Dim InstanceName As String = CType(ds.Tables(0).Rows(Registro).Item(NAME_INSTANCE), String)
                 Dim Port As String = CType(ds.Tables(0).Rows(Registro).Item(NAME_PORT), String)
                 Dim DatabaseName As String = CType(ds.Tables(0).Rows(Registro).Item(NAME_DATABASE), String)
-                Me.StringConnection = "Provider=SQLSERVER;Driver={SQL Server};Server=" & ComputerName & DatabaseName & ";Trusted_Connection=yes;" & InstanceName
+                Me.StringConnection = "Provider=SQLOLEDB;Data Source=" & ComputerName & "\" & InstanceName & "," & Port & ";Initial Catalog=" & DatabaseName & ";Integrated Security=SSPI"
             End If
             Command = New OleDbCommand()
         End Sub
