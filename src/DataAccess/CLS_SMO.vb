@@ -38,6 +38,7 @@ Namespace DataAccess
             Tranferir.DestinationDatabase = TargetConnectionInfo.Database
             ' Both ends use SQL login credentials taken from the two CLS_SQLConnectionInfo
             ' objects.
+            Tranferir.DestinationLoginSecure = False
             Tranferir.DestinationLogin = TargetConnectionInfo.UserName
             Tranferir.DestinationPassword = TargetConnectionInfo.Password
             Tranferir.CopySchema = True
