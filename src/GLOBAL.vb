@@ -68,9 +68,9 @@ Public Module [GLOBAL]
 
 
                 Catch ex As Exception
-                    ' Any failure here gives NO: missing or malformed fields, the check itself, or
-                    ' writing the file. This holds even after a successful check.
-                    eExistsDbMinetra = CLS_ENUMERATORS.eBoolean.NO
+                    ' A failure before the value is known gives NO: missing or malformed fields, or
+                    ' the check itself. A failure writing the file keeps the checked value.
+                    If eExistsDbMinetra = CLS_ENUMERATORS.eBoolean.NONE Then eExistsDbMinetra = CLS_ENUMERATORS.eBoolean.NO
                 End Try
             End If
             Return eExistsDbMinetra
