@@ -57,6 +57,9 @@ Public Class PermisosTests
             seen.Add(item)
         Next
         Assert.Equal(New CLS_PERMISOS() {a, b2}, seen.ToArray())
+        ' an empty entry (a load that gave nothing) ends the lookup as not found, never as entry 0
+        col.Add(Nothing)
+        Assert.Equal(-1, col.GetIndexByID_(5))
     End Sub
 
     Private Class PuestoProbe

@@ -77,8 +77,8 @@ Public Class CLS_PERMISOS_COLLECTION
     End Function
 
     ''' <summary>
-    ''' Returns the index of the first entry whose Sistema equals nID, or -1 when none matches, so
-    ''' an index from a later duplicate is never returned.
+    ''' Returns the index of the first entry whose Sistema equals nID, or -1 when none matches
+    ''' before an empty entry, so an index from a later duplicate is never returned.
     ''' </summary>
     Public Function GetIndexByID_(ByVal nID As Integer) As Integer
 
@@ -93,7 +93,7 @@ Public Class CLS_PERMISOS_COLLECTION
             Next
             Return (idx)
         Catch
-
+            Return (-1)
         End Try
 
     End Function
