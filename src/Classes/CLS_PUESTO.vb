@@ -68,7 +68,7 @@ Namespace Classes
         Public Overridable Function Update() As Integer
             Try
                 Dim nFilas = SqlHelper.ExecuteNonQuery(StringTable.GetString(1897493945) & Descripcion & StringTable.GetString(1897475145) & m_NIVEL.ToString & StringTable.GetString(1897475190) & m_DIAINI.ToString & StringTable.GetString(1897475175) & m_DIAFIN.ToString & StringTable.GetString(1897475220) & m_DIAS & StringTable.GetString(1897475202) & Format(m_HORAINI, StringTable.GetString(1897475005)) & StringTable.GetString(1897475252) & Format(m_HORAFIN, StringTable.GetString(1897475005)) & StringTable.GetString(1897493982) & Clave & StringTable.GetString(1897475266), CONFIG.CONN_STRING_PASS)
-                m_PERMISOS.SetPermisosPuesto_(nFilas)
+                m_PERMISOS.SetPermisosPuesto_(ID)
                 Return nFilas
 
             Catch ex As Exception
