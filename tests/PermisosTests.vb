@@ -104,7 +104,8 @@ Public Class PermisosTests
     ''' A PASS database with the tables and columns the permission SQL names: system VTA (3); users
     ''' ana (5), with modules 1 and 4 of the catalog 1, 2, 4, and luis (6), with all three, in the
     ''' columns the readers use (idUser, IDSIST, MODULO, NOPERM); writer rows (IDUSUAR, MODULO =
-    ''' system, NOPERM); ana's menu option VTA01, with a direct permission and two of group CAJEROS.
+    ''' system, NOPERM); ana's menu option VTA01, with a direct permission and two of group CAJEROS
+    ''' in system VTA, and one of the group in system 19.
     ''' </summary>
     Private Shared Function PassDatabase() As String
         Return NewDatabase(
@@ -116,10 +117,10 @@ Public Class PermisosTests
             "INSERT INTO QPROV_PERMISOS (IDUSUAR, MODULO, NOPERM) VALUES (5, 3, 9), (6, 3, 1)",
             "INSERT INTO QPROV_PERMISOS (idUser, opcionMenu, tipoPermiso) VALUES (5, 'VTA01', 1)",
             "CREATE TABLE prov_permisosSistProv (Idx int, [Key] varchar(200), Txt varchar(200), Aux varchar(400), id_sist int)",
-            "INSERT INTO prov_permisosSistProv VALUES (30, 'ANULAR', 'Anular', ' ventas', 19), (31, 'REIMPR', 'Reimprimir', NULL, 19), (32, 'DESC', 'Descuento', '', 19)",
+            "INSERT INTO prov_permisosSistProv VALUES (30, 'ANULAR', 'Anular', ' ventas', 3), (31, 'REIMPR', 'Reimprimir', NULL, 3), (32, 'DESC', 'Descuento', '', 3), (33, 'CERRAR', 'Cerrar', NULL, 19)",
             "CREATE TABLE qprov_permisos_extra (Permiso varchar(200), Grupo varchar(50), IDUsuar int, IDSIST int); INSERT INTO qprov_permisos_extra VALUES ('ANULAR', 'CAJEROS', 5, 3)",
             "CREATE TABLE qprov_grupo_usuarios (ID_GRUPO int, IDUsuar int); INSERT INTO qprov_grupo_usuarios VALUES (8, 5)",
-            "CREATE TABLE qprov_grupo_permisos (Idx int, ID_GRUPO int, Grupo varchar(50)); INSERT INTO qprov_grupo_permisos VALUES (31, 8, 'CAJEROS'), (32, 8, 'CAJEROS')",
+            "CREATE TABLE qprov_grupo_permisos (Idx int, ID_GRUPO int, Grupo varchar(50)); INSERT INTO qprov_grupo_permisos VALUES (31, 8, 'CAJEROS'), (32, 8, 'CAJEROS'), (33, 8, 'CAJEROS')",
             "CREATE TABLE qprov_opcion_box (module int, root varchar(200), id_grupo varchar(50), _Enabled bit)",
             "INSERT INTO qprov_opcion_box VALUES (30, 'menu/VTA01', 'CAJEROS', 1), (31, 'menu/VTA01', 'CAJEROS', 0)")
     End Function
@@ -140,6 +141,17 @@ Public Class PermisosTests
         End Using
         Dim rows = SqlHelper.ExecuteDatatable("SELECT IDUSUAR, MODULO, NOPERM FROM QPROV_PERMISOS WHERE IDUSUAR IS NOT NULL ORDER BY IDUSUAR, NOPERM", cs)
         Assert.Equal({"5 3 2", "5 3 7", "6 3 1"}, rows.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1) & " " & r(2)))
+        ' each save replaces the user's rows of its own system only (ana's own system is 3)
+        Dim other As New CLS_PERMISOS With {.Sistema = "4"}
+        other(1) = True
+        other.SavePermisos(5, cs)
+        other(1) = False
+        other(8) = True
+        other.SavePermisos(5, cs)
+        p(7) = False
+        p.SavePermisos(5, cs)
+        rows = SqlHelper.ExecuteDatatable("SELECT IDUSUAR, MODULO, NOPERM FROM QPROV_PERMISOS WHERE IDUSUAR IS NOT NULL ORDER BY IDUSUAR, MODULO, NOPERM", cs)
+        Assert.Equal({"5 3 2", "5 4 8", "6 3 1"}, rows.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1) & " " & r(2)))
     End Sub
 
     <Fact>

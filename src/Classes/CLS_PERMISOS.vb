@@ -72,7 +72,7 @@ Namespace Classes
                 ' The delete must run before the inserts, so the stored rows end up matching
                 ' exactly the flags that are True now. Flags cleared since the last save disappear
                 ' this way.
-                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN CAT_CTRLUSUARIOS u ON u.IDUSUAR = m.IDUSUAR WHERE u.idsist=" + _
+                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN CAT_CTRLUSUARIOS u ON u.IDUSUAR = m.IDUSUAR WHERE m.MODULO=" + _
                                             idSist + " AND m.IDUSUAR = " + UserID.ToString, [GLOBAL].CONFIG.CONN_STRING_PASS)
 
                 ' Only indices 0 to 99 are written, so slot 100 is never persisted by this loop.
@@ -114,7 +114,7 @@ Namespace Classes
                 Dim res As Integer
                 Dim index As Integer
                 Dim idSist As String = CInt(Sistema).ToString()
-                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN CAT_PUESTOS u ON u.NID_PUES = m.NID_PUES WHERE m.NID_PUES = " + idSist + " AND u.nid_pues=" + PuestoID.ToString, [GLOBAL].CONFIG.CONN_STRING_PASS)
+                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN CAT_PUESTOS u ON u.NID_PUES = m.NID_PUES WHERE m.MODULO = " + idSist + " AND u.nid_pues=" + PuestoID.ToString, [GLOBAL].CONFIG.CONN_STRING_PASS)
 
                 For index = 0 To 99
                     If Me(index) Then
@@ -136,7 +136,7 @@ Namespace Classes
                 Dim res As Integer
                 Dim index As Integer
                 Dim idSist As String = CInt(Sistema).ToString()
-                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN qprov_grupo u ON u.ID_GRUPO = m.ID_GRUPO WHERE m.ID_GRUPO = " + idSist + " AND u.id_grupo=" +
+                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN qprov_grupo u ON u.ID_GRUPO = m.ID_GRUPO WHERE m.MODULO = " + idSist + " AND u.id_grupo=" +
                                             GroupID.ToString, [GLOBAL].CONFIG.CONN_STRING_PASS)
 
                 For index = 0 To 99
@@ -177,7 +177,7 @@ Namespace Classes
                 Dim res As Integer
                 Dim index As Integer
                 Dim idSist As String = CInt(Sistema).ToString()
-                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN CAT_CTRLUSUARIOS u ON u.IDUSUAR = m.IDUSUAR WHERE u.idsist=" + _
+                res = SqlHelper.ExecuteNonQuery("DELETE QPROV_PERMISOS FROM QPROV_PERMISOS m INNER JOIN CAT_CTRLUSUARIOS u ON u.IDUSUAR = m.IDUSUAR WHERE m.MODULO=" + _
                                             idSist + " AND m.IDUSUAR = " + UserID.ToString, ConexionStringsP)
 
                 For index = 0 To 99
@@ -217,24 +217,27 @@ Namespace Classes
                 ' ExecuteNonQuery call.
                 Dim sSql As New Text.StringBuilder
                 sSql.AppendFormat("UPDATE qprov_opcion_menu SET use_detailed_permission = 1 WHERE Clave = '{0}'{2}", SqlText(OptionKey), SqlText(GroupCode), Environment.NewLine)
-                sSql.AppendFormat("DELETE FROM qprov_opcion_menu_permiso WHERE Grupo = '{0}' AND sistema = '{1}'{2}", SqlText(GroupCode), SqlText(SystemCode), Environment.NewLine)
+                sSql.AppendFormat("DELETE FROM qprov_opcion_menu_permiso WHERE Grupo = '{0}' AND clave_opcion_menu = '{3}' AND sistema = '{1}'{2}", SqlText(GroupCode), SqlText(SystemCode), Environment.NewLine, SqlText(OptionKey))
                 sSql.AppendFormat("UPDATE qprov_opcion_box SET _Enabled = 0 WHERE root = 'menu/{0}' and id_grupo = '{1}'{2}", SqlText(OptionKey), SqlText(GroupCode), Environment.NewLine)
 
                 Dim sb As New System.Text.StringBuilder
+                Dim sModulos As New System.Text.StringBuilder
 
                 For index = 0 To 99
                     If Me(index) Then
-                        ' The newline goes only between INSERT statements, never before the first
-                        ' one.
+                        ' The newline goes only between INSERT statements, and the comma between
+                        ' module numbers, never before the first one.
                         If Not String.IsNullOrWhiteSpace(sb.ToString) Then
                             sb.AppendFormat("{0}", Environment.NewLine)
+                            sModulos.Append(", ")
                         End If
-                        sb.AppendFormat("INSERT INTO qprov_opcion_menu_permiso(Grupo ,clave_opcion_menu ,noPerm, sistema) VALUES('{0}', '{1}', '{2}')", SqlText(GroupCode), SqlText(SystemCode), index.ToString)
+                        sb.AppendFormat("INSERT INTO qprov_opcion_menu_permiso(Grupo ,clave_opcion_menu ,noPerm, sistema) VALUES('{0}', '{1}', '{2}', '{3}')", SqlText(GroupCode), SqlText(OptionKey), index.ToString, SqlText(SystemCode))
+                        sModulos.Append(index)
                     End If
                 Next
 
                 If Not String.IsNullOrWhiteSpace(sb.ToString) Then
-                    sSql.AppendLine("UPDATE qprov_opcion_box SET _Enabled = 1 WHERE root IN (")
+                    sSql.AppendFormat("UPDATE qprov_opcion_box SET _Enabled = 1 WHERE root = 'menu/{0}' and id_grupo = '{1}' and module IN ({2}){3}", SqlText(OptionKey), SqlText(GroupCode), sModulos, Environment.NewLine)
                     sSql.Append(sb.ToString)
                 End If
 
@@ -523,12 +526,12 @@ Namespace Classes
                 sSql.AppendLine("DECLARE @Complements AS TABLE(Idx INT, [Key] VARCHAR(200), Txt VARCHAR(200), Aux VARCHAR(400), Grupo VARCHAR(50))")
                 sSql.AppendLine("INSERT INTO @Complements(Idx,[Key],Txt,Aux,Grupo) SELECT DISTINCT p.Idx,p.[Key],p.Txt,p.Aux, qp.Grupo")
                 sSql.AppendLine("FROM prov_permisosSistProv p INNER JOIN qprov_permisos_extra qp ON p.[Key] = qp.Permiso")
-                sSql.AppendLine("WHERE p.id_sist = 19 AND qp.IDUsuar = @Id_User AND qp.IDSIST = @ID_SIST")
+                sSql.AppendLine("WHERE p.id_sist = @ID_SIST AND qp.IDUsuar = @Id_User AND qp.IDSIST = @ID_SIST")
                 ' DISTINCT applies to each INSERT separately, so one Idx can appear more than
                 ' once, once per source or group.
                 sSql.AppendLine("INSERT INTO @Complements(Idx,[Key],Txt,Aux,Grupo) SELECT DISTINCT p.Idx,p.[Key],p.Txt,p.Aux, g.Grupo")
                 sSql.AppendLine("FROM prov_permisosSistProv p INNER JOIN qprov_grupo_permisos g ON p.Idx = g.Idx INNER JOIN qprov_grupo_usuarios gu ON gu.ID_GRUPO = g.ID_GRUPO")
-                sSql.AppendLine("WHERE p.id_sist = 19 AND gu.IDUsuar = @Id_User")
+                sSql.AppendLine("WHERE p.id_sist = @ID_SIST AND gu.IDUsuar = @Id_User")
                 ' There is no ORDER BY. When an Idx comes back more than once,
                 ' GetMenuOptionPermissions ends with the flag from whichever row is read last.
                 sSql.AppendLine("SELECT MODULO = k.Idx,[DESCRIPCION] = CONCAT(k.Txt, k.Aux),ASIGNADO = IIF(m.module IS NULL,0,1)")
