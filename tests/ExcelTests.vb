@@ -125,8 +125,8 @@ Public Class ExcelTests
         Dim csv = Path.Combine(Dir(), "69.csv")
         File.WriteAllText(csv, "Lista|x" & vbLf & "Anexo_69-2|" & vbLf & "AAA010101AAA|Uno|Definitivo" & vbLf & "BBB|Dos " & vbLf & """partido" & vbLf & "CCC|Tres|Presunto|Sobra", Encoding.UTF8)
         Dim dt = CLS_Excel.GetCSVFile69New(csv, Catalogos(0), "Proveedores", "SI")
-        Assert.Equal({"Col1", "Col2", "Col3"}, dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
-        Assert.Equal({"AAA010101AAA|Uno|Definitivo", "BBB|Dos partido|", "CCC|Tres|Presunto"}, Values(dt))
+        Assert.Equal({"Col1", "Col2", "Col3", "RFC", "Situación"}, dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+        Assert.Equal({"AAA010101AAA|Uno|Definitivo||", "BBB|Dos partido|||", "CCC|Tres|Presunto|Sobra|"}, Values(dt))
         Assert.DoesNotContain("""", File.ReadAllText(csv))
 
         Assert.Equal(3 + 2, CLS_Excel.GetCSVFile69New(csv, Catalogos(2), "Proveedores", "SI").Rows.Count)

@@ -686,8 +686,10 @@ Public Class CLS_Excel
                                 dt.Columns.Add(String.Format("Col{0}", a))
                             Next
                         End If
+                        ' Then one column for each described row kept above, named by its
+                        ' Descripcion, in Columna order.
                         For Each row As DataRow In Objx
-                            If row("Columna").ToString = "-" Or row("Columna").ToString = String.Empty Then
+                            If row("Columna").ToString <> "-" And row("Columna").ToString <> String.Empty Then
                                 dt.Columns.Add(row("Descripcion").ToString)
                             End If
                         Next
