@@ -51,6 +51,7 @@ Namespace BusinessLayer
                 Req.UsePassive = False
 
                 Dim Resp As FtpWebResponse = DirectCast(Req.GetResponse(), FtpWebResponse)
+                Resp.Close()
 
                 Return True
             Catch ex As Exception
