@@ -579,7 +579,7 @@ Public Class CLS_Email
 
                 'send email through SendGrid
                 Dim SendGridMail = CreateSendGridInstance()
-                SendGridMail.SendMail(SendGridMail.sender, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                SendGridMail.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
             Else
                 'Send the Email through the SMTP Client
                 Call CLS_EmailSMTP_BAL.SendEmailMessage(SmtpServer, SmtpPort, SmtpLogin, SmtpPass, strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
