@@ -65,7 +65,7 @@ Public Class MailTests
     Public Sub MeetingInvitationCarriesTheCalendarRequest()
         Dim tag = Guid.NewGuid().ToString("N")
         Dim start = New Date(2031, 3, 4, 10, 0, 0, DateTimeKind.Utc)
-        CLS_EmailSMTP_BAL.SendNotificationEmail("127.0.0.1", Port, "", "", False, "agenda@example.com", "Ana <ana@example.com>", "Agenda", "Junta " & tag, "Revisión mensual",
+        CLS_EmailSMTP_BAL.SendNotificationEmail("127.0.0.1", Port, "", "", False, "agenda@example.com", "Ana <ana@example.com>", "Agenda", "Junta " & tag, "Revisión" & vbCrLf & "mensual",
                                         start, start.AddHours(1), "Sala 2")
         Dim msg = Maildir(tag).Single()
         Assert.Contains("method=REQUEST", msg)
@@ -74,6 +74,7 @@ Public Class MailTests
         Assert.Contains("DTSTART:20310304T100000Z", cal)
         Assert.Contains("DTEND:20310304T110000Z", cal)
         Assert.Contains("LOCATION: Sala 2", cal)
+        Assert.Contains("DESCRIPTION:Revisión\nmensual", cal)
         Assert.Contains("ATTENDEE;CN=""Ana"";RSVP=TRUE:mailto:ana@example.com", cal)
         Assert.Contains("TRIGGER:-PT15M", cal)
     End Sub

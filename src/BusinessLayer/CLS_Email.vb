@@ -69,8 +69,11 @@ Public Class CLS_Email
             ' A fresh UID on every call means calendar clients see each send as a new event, never
             ' an update of an earlier one; SEQUENCE stays 0 to match.
             calendarInvite.AppendLine(String.Format("UID:{0}", Guid.NewGuid()))
-            calendarInvite.AppendLine(String.Format("DESCRIPTION:{0}", srtMessage))
-            calendarInvite.AppendLine(String.Format("X-ALT-DESC;FMTTYPE=text/html:{0}", srtMessage))
+            ' Line breaks in the message are written as the two characters \n, as calendar text
+            ' requires, so they cannot end the DESCRIPTION line early.
+            Dim calendarMessage As String = Replace(Replace(srtMessage, vbCrLf, "\n"), vbLf, "\n")
+            calendarInvite.AppendLine(String.Format("DESCRIPTION:{0}", calendarMessage))
+            calendarInvite.AppendLine(String.Format("X-ALT-DESC;FMTTYPE=text/html:{0}", calendarMessage))
             calendarInvite.AppendLine(String.Format("SUMMARY:{0}", srtSubjet))
             ' The sender address serves as both the organizer's display name and its mailto
             ' address.

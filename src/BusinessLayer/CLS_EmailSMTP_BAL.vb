@@ -68,8 +68,11 @@ Namespace BusinessLayer
             ' A new UID on each call makes every invitation a separate event. Sending again with
             ' the same times does not update an earlier one.
             sb.AppendLine(String.Format("UID:{0}", Guid.NewGuid()))
-            sb.AppendLine(String.Format("DESCRIPTION:{0}", srtMessage))
-            sb.AppendLine(String.Format("X-ALT-DESC;FMTTYPE=text/html:{0}", srtMessage))
+            ' Line breaks in the message are written as the two characters \n, as calendar text
+            ' requires, so they cannot end the DESCRIPTION line early.
+            Dim calendarMessage As String = Replace(Replace(srtMessage, vbCrLf, "\n"), vbLf, "\n")
+            sb.AppendLine(String.Format("DESCRIPTION:{0}", calendarMessage))
+            sb.AppendLine(String.Format("X-ALT-DESC;FMTTYPE=text/html:{0}", calendarMessage))
             sb.AppendLine(String.Format("SUMMARY:{0}", MailMessage.Subject))
             sb.AppendLine(String.Format("ORGANIZER:MAILTO:{0}", SrtFrom))
             sb.AppendLine(String.Format(""))
