@@ -59,6 +59,8 @@ Public Class MailTests
         Assert.Contains("<p>Hola <b>Ana</b></p>", Part(msg, "text/html"))
         Assert.Contains("factura.txt", msg)
         Assert.Equal("adjunto " & tag, Part(msg, "text/plain; name=factura.txt"))
+        CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "ventas@example.com", "Ventas", {"", "gil@example.com"}, "Copia " & tag, "T", False, False, Nothing, False, {"luis@example.com"})
+        Assert.Contains("To: gil@example.com", Maildir("Copia " & tag).Single())
     End Sub
 
     <Fact>
@@ -123,6 +125,11 @@ Public Class MailTests
         Assert.Equal("Must provide in all parameters", Assert.ThrowsAny(Of Exception)(Function() CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "a@example.com", "A", "b@example.com", "", "Texto")).Message)
         Assert.Equal("Invalid Smtp Port 0", Assert.ThrowsAny(Of Exception)(Function() CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", 0, "", "", "a@example.com", "A", {"b@example.com"}, "S", "T", False, False, Nothing, False)).Message)
         Assert.Equal("Invalid/Empty Smtp Server", Assert.ThrowsAny(Of Exception)(Function() CLS_EmailSMTP_BAL.SendEmailMessage("", Port, "", "", "a@example.com", "A", {"b@example.com"}, "S", "T", False, False, Nothing, False, False)).Message)
+        Assert.Equal("Must provide in all parameters", Assert.ThrowsAny(Of Exception)(Function() CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "a@example.com", "A", New List(Of String) From {"no es correo"}, "S", "T", False, False, Nothing, False, New List(Of String) From {"c@example.com"})).Message)
+        Assert.IsAssignableFrom(Of IO.IOException)(Assert.ThrowsAny(Of Exception)(Function() CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "a@example.com", "A", {"b@example.com"}, "S", "T", False, False, {"/no/existe.txt"}, False, False)))
+        Dim tag = Guid.NewGuid().ToString("N")
+        Assert.Contains("no es correo", Assert.ThrowsAny(Of Exception)(Function() CLS_EmailSMTP_BAL.SendEmailMessage("127.0.0.1", Port, "", "", "a@example.com", "A", {"no es correo", "b@example.com"}, "Uno " & tag, "T", False, False, Nothing, False)).Message)
+        Assert.Contains("To: b@example.com", Maildir(tag).Single())
     End Sub
 
     <Fact>

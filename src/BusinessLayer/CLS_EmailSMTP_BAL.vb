@@ -338,10 +338,9 @@ Namespace BusinessLayer
 
                 If Not String.IsNullOrEmpty(SmtpServer) Then
                     If SmtpPort > 0 Then
-                        ' Any failure from here to the send is swallowed: a malformed To address,
-                        ' a missing attachment file or an SMTP error. The caller gets no exception
-                        ' and no message goes out. Only an empty server or a port of zero or less
-                        ' reaches the caller.
+                        ' Any failure from here to the send reaches the caller: a malformed To
+                        ' address, a missing attachment file or an SMTP error, and then no message
+                        ' goes out.
                         Try
                             'Create a mail message
                             Dim eMail As MailMessage = New MailMessage
@@ -412,7 +411,8 @@ Namespace BusinessLayer
                             eMail.Attachments.Dispose()
                             eMail.Dispose()
                         Catch ex As Exception
-                            'Do nothing this could happen due to an invalid to email address. 
+                            'This could happen due to an invalid to email address; nothing was sent.
+                            Throw
                         End Try
                     Else
                         Throw New Exception(String.Format("Invalid Smtp Port {0}", SmtpPort.ToString))
@@ -433,10 +433,11 @@ Namespace BusinessLayer
                 If Not String.IsNullOrEmpty(SmtpServer) Then
                     If SmtpPort > 0 Then
                         'Create one email for each recipient
+                        Dim NotSent As New List(Of String)
                         For Each Recipient As String In strTo
                             ' A failure here skips only this recipient and the loop goes on with
-                            ' the next one. The caller is not told which recipients got the
-                            ' message.
+                            ' the next one. The recipients that failed are named to the caller
+                            ' after the loop.
                             Try
                                 'Create a mail message
                                 If Not String.IsNullOrEmpty(Recipient) Then
@@ -497,9 +498,13 @@ Namespace BusinessLayer
                                     eMail.Dispose()
                                 End If
                             Catch ex As Exception
-                                'Do nothing this could happen due to an invalid to email address. 
+                                'This could happen due to an invalid to email address.
+                                NotSent.Add(String.Format("{0} ({1})", Recipient, ex.Message))
                             End Try
                         Next
+                        If NotSent.Count > 0 Then
+                            Throw New Exception(String.Format("Could not send to: {0}", String.Join("; ", NotSent)))
+                        End If
                     Else
                         Throw New Exception(String.Format("Invalid Smtp Port {0}", SmtpPort.ToString))
                     End If
@@ -562,13 +567,12 @@ Namespace BusinessLayer
             Try
                 If Not String.IsNullOrEmpty(SmtpServer) Then
                     If SmtpPort > 0 Then
-                        ' The message goes out only when the first entry is non-empty; every later
-                        ' non-empty entry is added as a To address too. An empty array throws
-                        ' IndexOutOfRangeException, which reaches the caller.
-                        If (Not String.IsNullOrEmpty(strTo(0))) Then
+                        ' Every non-empty entry is added as a To address. With none, nothing is
+                        ' sent and the caller is told, as the List overload does for an empty list.
+                        If strTo.Any(Function(address) Not String.IsNullOrEmpty(address)) Then
                             'Create a mail message
-                            Dim eMail As MailMessage = New MailMessage(New MailAddress(strFrom.Trim, displayNameFrom.Trim), New MailAddress(strTo(0).Trim))
-                            For Each add_to_Item As String In strTo.Skip(1)
+                            Dim eMail As MailMessage = New MailMessage With {.From = New MailAddress(strFrom.Trim, displayNameFrom.Trim)}
+                            For Each add_to_Item As String In strTo
                                 If Not String.IsNullOrEmpty(add_to_Item) Then eMail.To.Add(New MailAddress(add_to_Item.Trim))
                             Next
 
@@ -627,6 +631,8 @@ Namespace BusinessLayer
                             'Clean up
                             eMail.Attachments.Dispose()
                             eMail.Dispose()
+                        Else
+                            Throw New Exception("Must provide in all parameters")
                         End If
                     Else
                         Throw New Exception(String.Format("Invalid Smtp Port {0}", SmtpPort.ToString))
