@@ -30,6 +30,9 @@ Public Class FileTests
         File.WriteAllText(Path.Combine(dir, "b.txt"), "viejo")
         Assert.True(CLS_FileAccess.MoveToDirectory(Path.Combine(dir, "sub", "a.txt"), dir, "b.txt"))
         Assert.Equal("año 1", File.ReadAllText(Path.Combine(dir, "b.txt")))
+        Assert.True(CLS_FileAccess.MoveToDirectory(Path.Combine(dir, "b.txt"), Path.Combine(dir, "sub", "..")))
+        Assert.True(CLS_FileAccess.MoveToDirectory(Path.Combine(dir, "b.txt"), Path.Combine(dir, "."), "b.txt"))
+        Assert.Equal("año 1", File.ReadAllText(Path.Combine(dir, "b.txt")))
     End Sub
 
     <Fact>

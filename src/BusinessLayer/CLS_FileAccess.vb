@@ -218,9 +218,9 @@ Namespace BusinessLayer
                     ' Se copia el archivo al nuevo directorio y se elimina del original
                     Dim FullDest As String = Path.Combine(TargetDirectory, FileInfo.Name)
 
-                    ' The comparison is on the raw strings. When they are equal, the file stays
-                    ' where it is and the result is still True.
-                    If String.Compare(FilePath, FullDest) <> 0 Then
+                    ' The full paths are compared, ignoring case where file names do (Windows). When
+                    ' they name the same file, it stays where it is and the result is still True.
+                    If String.Compare(Path.GetFullPath(FilePath), Path.GetFullPath(FullDest), Path.DirectorySeparatorChar = "\"c) <> 0 Then
                         If File.Exists(FullDest) Then
                             ' On .NET Framework File.Move throws if the destination exists, so the
                             ' old copy is removed first.
@@ -267,7 +267,7 @@ Namespace BusinessLayer
                     ' Se copia el archivo al nuevo directorio y se elimina del original
                     Dim FullDest As String = Path.Combine(TargetDirectory, TargetName)
 
-                    If String.Compare(FilePath, FullDest) <> 0 Then
+                    If String.Compare(Path.GetFullPath(FilePath), Path.GetFullPath(FullDest), Path.DirectorySeparatorChar = "\"c) <> 0 Then
                         If File.Exists(FullDest) Then
                             File.Delete(FullDest)
                         End If
