@@ -62,6 +62,10 @@ Public Class TextRulesTests
             Assert.Equal(New Date(2024, 4, 25), CLS_DateTime.ParseExact("04/25/2024"))
             Assert.Equal(New Date(2024, 12, 25), CLS_DateTime.ParseExact("2024-12-25"))
             Assert.Throws(Of FormatException)(Function() CLS_DateTime.ParseExact("31/31/2024"))
+            Dim twoDigitYears As New CultureInfo("es-MX")
+            twoDigitYears.DateTimeFormat.ShortDatePattern = "dd/MM/yy"
+            Thread.CurrentThread.CurrentCulture = twoDigitYears
+            Assert.Equal(New Date(1925, 12, 25), CLS_DateTime.ParseExact("25/12/1925"))
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try

@@ -61,9 +61,9 @@ Public Class CLS_DateTime
                                            "dd-MM-yyyy", "MM-dd-yyyy", "yyyy-MM-dd", "dd-MM-yy", "MM-dd-yy"}
 
             Dim finalDate As Date = Date.ParseExact(DateString, dateFormats, System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.None)
-            ' The date is formatted with the user's short date pattern and parsed back under the
-            ' current culture, so only what that pattern carries survives.
-            finalDate = CDate(finalDate.ToString(CLS_DateTime.GetCurrentDateFormats))
+            ' Only the date part is kept, with its full year even where the user's short date
+            ' pattern writes two digits.
+            finalDate = finalDate.Date
             Return finalDate
         Catch exFormat As Exception
             ' Every failure, including a null input, surfaces as FormatException carrying only the
