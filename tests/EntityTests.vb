@@ -37,6 +37,13 @@ Public Class EntityTests
         filled.Copias = 9
         helper.FillEntityObject(filled, row)
         Assert.Equal(9, filled.Copias)
+        row("Activo") = DBNull.Value
+        row("Fondo") = DBNull.Value
+        row("Espera") = DBNull.Value
+        helper.FillEntityObject(filled, row)
+        Assert.False(filled.Activo)
+        Assert.Equal(0, filled.Fondo.ToArgb())
+        Assert.Equal(TimeSpan.Zero, filled.Espera)
     End Sub
 
     <Fact>

@@ -49,8 +49,10 @@ Public Class CLS_EntityObject
                     End Select
 
                     Dim dataValue As Object = Row(fieldName)
-                    ' Only string targets have DBNull replaced before the conversion.
-                    If IsDBNull(dataValue) AndAlso pType Is GetType(String) Then dataValue = String.Empty
+                    ' DBNull becomes an empty string for string targets (and TimeSpan, read as
+                    ' TimeSpan.Zero below) and Nothing for the rest, so the conversion gives the
+                    ' type's default: False, 0, or the Color of ARGB 0.
+                    If IsDBNull(dataValue) Then dataValue = If(pType Is GetType(String), String.Empty, Nothing)
                     value = CTypeDynamic(dataValue, pType)
 
                     Select Case info.PropertyType
@@ -66,8 +68,8 @@ Public Class CLS_EntityObject
 
                         Case GetType(TimeSpan)
                             ' Parses text written by TimeSpan.ToString, e.g. "01:30:00" back to
-                            ' one hour thirty minutes.
-                            value = TimeSpan.Parse(value.ToString())
+                            ' one hour thirty minutes; empty text is TimeSpan.Zero.
+                            value = If(String.IsNullOrEmpty(value), TimeSpan.Zero, TimeSpan.Parse(value.ToString()))
                     End Select
 
                     info.SetValue(EntityObject, value, Nothing)
