@@ -35,11 +35,12 @@ Public Class ChannelFactoryTests
             Dim config = Path.Combine(Path.GetTempPath(), $"echo-client-{Guid.NewGuid():N}.config")
             File.WriteAllText(config,
                 "<configuration><system.serviceModel>" &
-                "<bindings><basicHttpBinding><binding name=""plain"" /></basicHttpBinding></bindings>" &
+                "<bindings><basicHttpBinding><binding name=""tiny"" maxReceivedMessageSize=""1"" /><binding name=""plain"" maxReceivedMessageSize=""70000"" /></basicHttpBinding></bindings>" &
                 "<client><endpoint name=""echo"" address=""" & address & """ binding=""basicHttpBinding"" bindingConfiguration=""plain"" contract=""" & GetType(IEchoService).FullName & """ /></client>" &
                 "</system.serviceModel></configuration>")
             Try
                 Using factory As New CLS_CustomChannelFactory(Of IEchoService)(config)
+                    Assert.Equal(70000L, CType(factory.Endpoint.Binding, BasicHttpBinding).MaxReceivedMessageSize)
                     Dim channel = factory.CreateChannel()
                     Assert.Equal("echo: hola", channel.Echo("hola"))
                     CType(channel, IClientChannel).Close()

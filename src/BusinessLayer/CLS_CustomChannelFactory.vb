@@ -64,7 +64,7 @@ Public Class CLS_CustomChannelFactory(Of T)
 
         If (Not ce Is Nothing) Then
             If (ep.Binding Is Nothing) Then
-                ep.Binding = Me.GetBinding(ce.Binding, Config)
+                ep.Binding = Me.GetBinding(ce.Binding, ce.BindingConfiguration, Config)
             End If
 
             If (ep.Address Is Nothing) Then
@@ -82,13 +82,13 @@ Public Class CLS_CustomChannelFactory(Of T)
         Return ep
     End Function
 
-    Private Function GetBinding(ByVal bindingName As String, ByVal Config As System.ServiceModel.Configuration.ServiceModelSectionGroup) As System.ServiceModel.Channels.Binding
-        ' The binding name selects a binding type section. Only the first configured binding in
-        ' that section is used, whatever binding configuration the endpoint names. An empty
-        ' section yields Nothing.
+    Private Function GetBinding(ByVal bindingName As String, ByVal bindingConfigurationName As String, ByVal Config As System.ServiceModel.Configuration.ServiceModelSectionGroup) As System.ServiceModel.Channels.Binding
+        ' The binding name selects a binding type section, and the configured binding there named
+        ' as the endpoint's binding configuration is used; with none of that name, the first one.
+        ' An empty section yields Nothing.
         Dim bindingCollection As System.ServiceModel.Configuration.BindingCollectionElement = Config.Bindings(bindingName)
         If (bindingCollection.ConfiguredBindings.Count > 0) Then
-            Dim bindingConfiguration As System.ServiceModel.Configuration.IBindingConfigurationElement = bindingCollection.ConfiguredBindings(0)
+            Dim bindingConfiguration As System.ServiceModel.Configuration.IBindingConfigurationElement = If(bindingCollection.ConfiguredBindings.FirstOrDefault(Function(b) b.Name = bindingConfigurationName), bindingCollection.ConfiguredBindings(0))
             Dim binding As System.ServiceModel.Channels.Binding = Me.GetBindingInstance(bindingConfiguration)
             If (Not bindingConfiguration Is Nothing) Then
                 bindingConfiguration.ApplyConfiguration(binding)
