@@ -580,7 +580,7 @@ Public Class CLS_Config99
     ''' </summary>
     Private Function GetSettingNode(sectionname As String, key As String, value As String) As String
         Dim result As String
-        Dim setting As XmlNode = _xmlDoc.SelectSingleNode("/configuration/" & sectionname & "/add[@key='" & key & "']")
+        Dim setting As XmlNode = _xmlDoc.SelectSingleNode(sectionname & "/add[@key='" & key & "']")
         If setting IsNot Nothing Then
             result = setting.Attributes("value").InnerText
         Else
@@ -593,7 +593,7 @@ Public Class CLS_Config99
     ''' Updates only. A missing key is not created.
     ''' </summary>
     Private Sub SetSettingNode(sectionname As String, key As String, value As String)
-        Dim setting As XmlNode = _xmlDoc.SelectSingleNode("/configuration/" & sectionname & "/add[@key='" & key & "']")
+        Dim setting As XmlNode = _xmlDoc.SelectSingleNode(sectionname & "/add[@key='" & key & "']")
         If setting IsNot Nothing Then
             setting.Attributes("value").InnerText = value
         End If
