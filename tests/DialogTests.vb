@@ -136,6 +136,36 @@ Public Class DialogTests
         Keys(filtro, "2{ENTER}")
         Assert.True(f.IsDisposed)
         Assert.Equal(3D, f.RowSelected("Saldo"))
+        ' Date and number keys, some null, under a day-first culture: the caller's table stays as
+        ' given, a date is read as typed, and text that is no date or number shows the null rows once.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-MX")
+        Try
+            Dim fechas = Table("Fecha:DateTime,Nombre,Id:Int32", {#3/4/2024#, "Marzo", 1}, {#4/3/2024#, "Abril", 2}, {DBNull.Value, DBNull.Value, 3})
+            f = New AyudaF4(fechas, "", "Fecha", "Fecha", "Nombre", "Nombre")
+            f.Show()
+            Pump()
+            Assert.Equal("Nombre", Ctl(Of DataGridEnterEvent)(f, "dgAyuda").TableStyles(0).GridColumnStyles(1).HeaderText)
+            Dim ids = Function() Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Id")
+            filtro = Ctl(Of TextBox)(f, "tbFiltro")
+            filtro.Text = "x"
+            Assert.Equal({"3"}, ids())
+            filtro.Text = "04/03/2024"
+            Assert.Equal({"1"}, ids())
+            Keys(filtro, "{ENTER}")
+            Assert.Equal(1, f.RowSelected("Id"))
+            Assert.True(IsDBNull(fechas.Rows(2)("Fecha")) AndAlso IsDBNull(fechas.Rows(2)("Nombre")))
+            f = New AyudaF4(Table("Id:Int32,Nombre", {1, "Uno"}, {12, "Doce"}, {DBNull.Value, "Nada"}), "1", "Id", "Id", "Nombre", "Nombre")
+            f.Show()
+            Pump()
+            filtro = Ctl(Of TextBox)(f, "tbFiltro")
+            Assert.Equal({"Uno"}, Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Nombre"))
+            Keys(filtro, "{END}a")
+            Assert.Equal({"Nada"}, Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Nombre"))
+            f.Dispose()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>

@@ -24,7 +24,8 @@ Public Class AyudaF4
     Public Sub New(ByVal TablaAyuda As DataTable, ByVal PalabraFiltro As String, ByVal Columna1 As String, ByVal TituloColumna1 As String, Optional ByVal Columna2 As String = "", Optional ByVal TituloColumna2 As String = "", Optional ByVal Columna3 As String = "", Optional ByVal TituloColumna3 As String = "")
         MyBase.New()
 
-        tabla = TablaAyuda
+        ' A copy, so the empty texts written for null keys (AutoSize) stay out of the caller's table.
+        tabla = TablaAyuda.Copy
         Me.PalabraFiltro = PalabraFiltro
         ColumnaFiltrado1 = Columna1
         ColumnaFiltrado2 = Columna2
@@ -117,21 +118,22 @@ Public Class AyudaF4
             RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " LIKE '" & PalabraFiltro.Replace("'", "''") & "%'")
         ElseIf tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.DateTime")) Then
             Try
-                ' CDate only checks the text. If it fails, the filter falls back to IS NULL and
-                ' the box is cleared.
+                ' CDate reads the text as the user's culture writes dates, and the filter gets the
+                ' date in the invariant form it reads. If CDate fails, the filter falls back to IS
+                ' NULL and the box is cleared.
                 Dim fecha As Date = CDate(PalabraFiltro)
-                RowsFiltradas = tabla.Select(ColumnaFiltrado1 & "=#" & PalabraFiltro & "#")
+                RowsFiltradas = tabla.Select(ColumnaFiltrado1 & "=#" & fecha.ToString(Globalization.CultureInfo.InvariantCulture) & "#")
             Catch
                 RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " IS NULL")
                 Me.tbFiltro.Text = String.Empty
                 PalabraFiltro = String.Empty
             End Try
         Else
-            If PalabraFiltro <> String.Empty Then
+            If Decimal.TryParse(PalabraFiltro, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) Then
                 RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " = " & PalabraFiltro)
             Else
-                ' When the box is empty there is no value to compare with, so only rows whose key
-                ' is null are shown.
+                ' When the box holds no number (it is empty, or letters or a sign alone) there is no
+                ' value to compare with, so only rows whose key is null are shown.
                 RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " IS NULL")
             End If
 
@@ -157,13 +159,14 @@ Public Class AyudaF4
             If coltab.ColumnName = Columna Then
                 Dim sizeFormat As SizeF = g.MeasureString(coltab.Caption, Me.dgAyuda.Font, 500, stringFormat)
                 For Each row As DataRow In tabla.Rows
-                    ' This writes String.Empty into the caller's table, not only into the view, so
-                    ' the CStr below never gets DBNull.
-                    If row.Item(Columna).Equals(DBNull.Value) Then
+                    ' A null text key becomes String.Empty in tabla (the form's copy), so the LIKE
+                    ' filter and OK find it; a null number or date can't hold it and is measured as
+                    ' an empty text.
+                    If row.Item(Columna).Equals(DBNull.Value) AndAlso coltab.DataType.Equals(Type.GetType("System.String")) Then
                         row.Item(Columna) = String.Empty
                     End If
-                    If g.MeasureString(CStr(row.Item(Columna)), Me.dgAyuda.Font, 500, stringFormat).Width > sizeFormat.Width Then
-                        sizeFormat = g.MeasureString(CStr(row.Item(Columna)).TrimEnd(), Me.dgAyuda.Font, 500, stringFormat)
+                    If g.MeasureString(row.Item(Columna).ToString(), Me.dgAyuda.Font, 500, stringFormat).Width > sizeFormat.Width Then
+                        sizeFormat = g.MeasureString(row.Item(Columna).ToString().TrimEnd(), Me.dgAyuda.Font, 500, stringFormat)
                     End If
                 Next
 
@@ -197,18 +200,21 @@ Public Class AyudaF4
         ElseIf tabla.Columns.Item(ColumnaFiltrado1).DataType.Equals(Type.GetType("System.DateTime")) Then
             Try
                 Dim fecha As Date = CDate(Me.tbFiltro.Text)
-                RowsFiltradas = tabla.Select(ColumnaFiltrado1 & "=#" & Me.tbFiltro.Text & "#")
+                RowsFiltradas = tabla.Select(ColumnaFiltrado1 & "=#" & fecha.ToString(Globalization.CultureInfo.InvariantCulture) & "#")
             Catch
                 RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " IS NULL")
                 Me.tbFiltro.Text = String.Empty
             End Try
         Else
-            If Me.tbFiltro.Text <> String.Empty Then
+            If Decimal.TryParse(Me.tbFiltro.Text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) Then
                 RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " = " & Me.tbFiltro.Text)
             Else
                 RowsFiltradas = tabla.Select(ColumnaFiltrado1 & " IS NULL")
             End If
         End If
+        ' Text that is no date clears tbFiltro above, which has already run Filtrar again and
+        ' filled tabla2.
+        tabla2.Rows.Clear()
         For col = 0 To RowsFiltradas.Length - 1
             tabla2.ImportRow(RowsFiltradas(col))
         Next
@@ -255,13 +261,14 @@ Public Class AyudaF4
     End Sub
 
     ''' <summary>
-    ''' A key value written for the filter: text between quotes, a date between #.
+    ''' A key value written for the filter: text between quotes, a date between # in the invariant
+    ''' form the filter reads.
     ''' </summary>
     Private Function Literal(ByVal Columna As String, ByVal Valor As Object) As String
         If tabla.Columns.Item(Columna).DataType.Equals(Type.GetType("System.String")) Then
             Return "'" & CStr(Valor).Replace("'", "''") & "'"
         End If
-        Return "#" & CStr(Valor) & "#"
+        Return "#" & CDate(Valor).ToString(Globalization.CultureInfo.InvariantCulture) & "#"
     End Function
 
     Private Sub btnCancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelar.Click
