@@ -254,6 +254,18 @@ Public Class DialogTests
         Assert.Equal(am.gs(1897515855), display.Text)
         Keys(display, "5=")
         Assert.Equal("5", display.Text)
+        ' The point after an operator starts the next number (its texts are hidden).
+        Keys(display, "+")
+        Ctl(Of Button)(f, "BotonPunto").PerformClick()
+        Keys(display, "2")
+        Assert.Equal(am.gs(1897515844) & "2", display.Text)
+        ' The square root reads a fraction as the culture writes it.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+        display.Text = "6,25"
+        Ctl(Of Button)(f, "BotonRaiz").PerformClick()
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+        Assert.Equal("2,5", display.Text)
         f.Dispose()
     End Sub
 

@@ -67,6 +67,11 @@ Public Class Calculadora
     End Sub
 
     Private Sub BotonPunto_Click(sender As System.Object, e As System.EventArgs) Handles BotonPunto.Click
+        ' As a digit does, the point after a result or an operator starts the next number.
+        If Me.Calculando Then
+            Resultado.Clear()
+            Me.Calculando = False
+        End If
         ' Only one decimal separator is allowed in the display.
         If Resultado.Text.IndexOf(am.gs(1897465553)) < 0 Then
             'Si esta vacio el campo Resultado lo pone a Cero
@@ -222,11 +227,11 @@ Public Class Calculadora
 
     Private Sub BotonRaiz_Click(sender As System.Object, e As System.EventArgs) Handles BotonRaiz.Click
         Try
-            ' The sign check uses CDbl but the root is taken from Val.
+            ' The sign check and the root both read the display with CDbl, as the culture writes it.
             If CDbl(Resultado.Text) < 0 Then
                 Resultado.Text = am.gs(1897516025)
             Else
-                Resultado.Text = CStr(Math.Sqrt(Val(Resultado.Text)))
+                Resultado.Text = CStr(Math.Sqrt(CDbl(Resultado.Text)))
             End If
         Catch
             Resultado.Text = am.gs(1897515915)
