@@ -341,4 +341,33 @@ Public Class DialogTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ListaTakesEnterOnlyOnARow()
+        ' The list's query reads [GLOBAL], which cannot start here: the list stays empty.
+        Using boxes As New MessageBoxes, host As New Form
+            Dim lista As New CTRL_LISTA(New Classes.CLS_USUARIO With {.ID = 1})
+            host.Controls.Add(lista)
+            host.Show()
+            Pump()
+            Keys(Ctl(Of customGrid_)(lista, "GridPagos"), "{ENTER}")
+            Assert.False(lista.IsDisposed)
+            Assert.Equal(0, lista.SelectedValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MensajesInReadModeStopsMarkingOnceClosed()
+        ' The messages' query reads [GLOBAL], which cannot start here; a tick of the marking timer
+        ' after the control is closed would fail on the missing list.
+        Using boxes As New MessageBoxes, host As New Form
+            Dim mensajes As New CTRL_MENSAJES(New Classes.CLS_USUARIO With {.ID = 1, .Nombre = "Ana", .Iniciales = "AN"}, False)
+            host.Controls.Add(mensajes)
+            host.Show()
+            Pump()
+            Ctl(Of Button)(mensajes, "tbenviar").PerformClick()
+            Assert.True(mensajes.IsDisposed)
+            Pump(150)
+        End Using
+    End Sub
+
 End Class

@@ -106,6 +106,8 @@ Public Class CTRL_LISTA
 
     Private Sub GridPagos_GridEnterPressed_(ByVal sender As Object, ByVal e As EventArgs) Handles GridPagos.GridEnterPressed_
         Dim dr As DataRow = GridPagos.RowSelected
+        ' Nothing when no row is current (an empty list): Enter then chooses nothing.
+        If dr Is Nothing Then Exit Sub
         _selectedValue = CInt(dr("ID"))
         RaiseEvent SelectedClicked(Me, New EventArgs)
         ' Same order as in Seleccionalo: the host is told first, then the control is disposed.

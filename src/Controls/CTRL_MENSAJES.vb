@@ -83,9 +83,11 @@ Public Class CTRL_MENSAJES
                 txtmensaje.Focus()
             Else
 
-                ' Read mode only; this timer marks the current message as read.
+                ' Read mode only; this timer marks the current message as read. It is disposed
+                ' with the control, so no tick comes after the control is closed.
                 TEMP = New System.Windows.Forms.Timer
                 AddHandler TEMP.Tick, AddressOf TimerCortinascb_Tick
+                AddHandler Me.Disposed, Sub() TEMP.Dispose()
                 TEMP.Interval = 1000
                 TEMP.Enabled = True
 
