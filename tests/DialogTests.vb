@@ -136,6 +136,36 @@ Public Class DialogTests
         Keys(filtro, "2{ENTER}")
         Assert.True(f.IsDisposed)
         Assert.Equal(3D, f.RowSelected("Saldo"))
+        ' Date and number keys, some null, under a day-first culture: the caller's table stays as
+        ' given, a date is read as typed, and text that is no date or number shows the null rows once.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-MX")
+        Try
+            Dim fechas = Table("Fecha:DateTime,Nombre,Id:Int32", {#3/4/2024#, "Marzo", 1}, {#4/3/2024#, "Abril", 2}, {DBNull.Value, DBNull.Value, 3})
+            f = New AyudaF4(fechas, "", "Fecha", "Fecha", "Nombre", "Nombre")
+            f.Show()
+            Pump()
+            Assert.Equal("Nombre", Ctl(Of DataGridEnterEvent)(f, "dgAyuda").TableStyles(0).GridColumnStyles(1).HeaderText)
+            Dim ids = Function() Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Id")
+            filtro = Ctl(Of TextBox)(f, "tbFiltro")
+            filtro.Text = "x"
+            Assert.Equal({"3"}, ids())
+            filtro.Text = "04/03/2024"
+            Assert.Equal({"1"}, ids())
+            Keys(filtro, "{ENTER}")
+            Assert.Equal(1, f.RowSelected("Id"))
+            Assert.True(IsDBNull(fechas.Rows(2)("Fecha")) AndAlso IsDBNull(fechas.Rows(2)("Nombre")))
+            f = New AyudaF4(Table("Id:Int32,Nombre", {1, "Uno"}, {12, "Doce"}, {DBNull.Value, "Nada"}), "1", "Id", "Id", "Nombre", "Nombre")
+            f.Show()
+            Pump()
+            filtro = Ctl(Of TextBox)(f, "tbFiltro")
+            Assert.Equal({"Uno"}, Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Nombre"))
+            Keys(filtro, "{END}a")
+            Assert.Equal({"Nada"}, Column(Ctl(Of DataGridEnterEvent)(f, "dgAyuda").DataSource, "Nombre"))
+            f.Dispose()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
@@ -224,6 +254,18 @@ Public Class DialogTests
         Assert.Equal(am.gs(1897515855), display.Text)
         Keys(display, "5=")
         Assert.Equal("5", display.Text)
+        ' The point after an operator starts the next number (its texts are hidden).
+        Keys(display, "+")
+        Ctl(Of Button)(f, "BotonPunto").PerformClick()
+        Keys(display, "2")
+        Assert.Equal(am.gs(1897515844) & "2", display.Text)
+        ' The square root reads a fraction as the culture writes it.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+        display.Text = "6,25"
+        Ctl(Of Button)(f, "BotonRaiz").PerformClick()
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+        Assert.Equal("2,5", display.Text)
         f.Dispose()
     End Sub
 
@@ -296,6 +338,35 @@ Public Class DialogTests
             Pump()
             Assert.True(Ctl(Of Control)(spinner, "ProgressPanel1").Visible)
             Assert.False(Ctl(Of ProgressBar)(spinner, "ProgressBarControl1").Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListaTakesEnterOnlyOnARow()
+        ' The list's query reads [GLOBAL], which cannot start here: the list stays empty.
+        Using boxes As New MessageBoxes, host As New Form
+            Dim lista As New CTRL_LISTA(New Classes.CLS_USUARIO With {.ID = 1})
+            host.Controls.Add(lista)
+            host.Show()
+            Pump()
+            Keys(Ctl(Of customGrid_)(lista, "GridPagos"), "{ENTER}")
+            Assert.False(lista.IsDisposed)
+            Assert.Equal(0, lista.SelectedValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MensajesInReadModeStopsMarkingOnceClosed()
+        ' The messages' query reads [GLOBAL], which cannot start here; a tick of the marking timer
+        ' after the control is closed would fail on the missing list.
+        Using boxes As New MessageBoxes, host As New Form
+            Dim mensajes As New CTRL_MENSAJES(New Classes.CLS_USUARIO With {.ID = 1, .Nombre = "Ana", .Iniciales = "AN"}, False)
+            host.Controls.Add(mensajes)
+            host.Show()
+            Pump()
+            Ctl(Of Button)(mensajes, "tbenviar").PerformClick()
+            Assert.True(mensajes.IsDisposed)
+            Pump(150)
         End Using
     End Sub
 
