@@ -86,6 +86,7 @@ Public Class SocketsTests
         Try
             Assert.True(Await WaitFor(Function() server.GetConnectedClientsCount() = 1))
             client.Connect("127.0.0.1", port)
+            Assert.True(client.Connecting)
             Assert.True(Await WaitFor(Function() server.Informed.Count = 1))
             Dim connected As CLS_ConnectedClient = server.Informed.First()
             Assert.Equal("Ventas", connected.Module)
@@ -164,6 +165,7 @@ Public Class SocketsTests
         Dim dos As New SZ(New SZ.Client_Info With {.Id = "2", .Module = "Ventas", .Name = "Dos"})
         Dim status As New ConcurrentQueue(Of SZ.eStatus), monitoring As New ConcurrentQueue(Of Boolean)
         Dim received As SZ.Request = Nothing, answer As SZ.Response = Nothing
+        Dim zone = Environment.GetEnvironmentVariable("TZ")
         AddHandler uno.OnStatusChange, Sub(s) status.Enqueue(s)
         AddHandler uno.OnMonitoring, Sub(m) monitoring.Enqueue(m.IsMonitoring)
         AddHandler uno.OnResponse, Sub(s, r) answer = r
@@ -174,22 +176,30 @@ Public Class SocketsTests
         Try
             Assert.StartsWith("listening", relay.StandardOutput.ReadLine())
             uno.Connect("127.0.0.1", port)
+            Assert.True(uno.Connecting)
             Assert.True(Await WaitFor(Function() status.Contains(SZ.eStatus.CONECTADO)))
             dos.Connect("127.0.0.1", port)
             Assert.True(Await WaitFor(Function() status.Contains(SZ.eStatus.MONITOREANDO)))
 
+            ' Made under UTC-6, the request and its answer still carry UTC times.
+            Environment.SetEnvironmentVariable("TZ", "America/Mexico_City")
+            TimeZoneInfo.ClearCachedData()
             Dim request As New SZ.Request With {.ResquestType = SZ.eRequestType.ESTATUS, .Data = "ping"}
             uno.SendRequest(request)
             Assert.True(Await WaitFor(Function() answer IsNot Nothing))
             Assert.Equal(request.Id, received.Id)
             Assert.Equal(request.Id, answer.RequestId)
             Assert.Equal("pong ping", answer.Data)
+            Assert.InRange(received.RequestDate, Date.UtcNow.AddMinutes(-1), Date.UtcNow)
+            Assert.InRange(answer.ResponseDate, Date.UtcNow.AddMinutes(-1), Date.UtcNow)
 
             dos.Disconnect()
             Assert.True(Await WaitFor(Function() monitoring.Count = 2))
             Assert.Equal({True, False}, monitoring.ToArray())
             Assert.Equal({SZ.eStatus.DESCONECTADO, SZ.eStatus.CONECTADO, SZ.eStatus.MONITOREANDO, SZ.eStatus.CONECTADO}, status.ToArray())
         Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
             uno.Disconnect()
             dos.Disconnect()
             If Not relay.HasExited Then relay.Kill()

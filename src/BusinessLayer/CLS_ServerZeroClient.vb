@@ -26,15 +26,11 @@ Public Class CLS_ServerZeroClient
 
     Public ReadOnly Property Connecting As Boolean
         Get
-            Return _connecting
+            Return _tcpClient.Connecting
         End Get
     End Property
 
     Public Sub New(ClientInfo As Client_Info)
-
-        ' This is read once at construction. Connecting returns this snapshot and nothing else in
-        ' this class updates it.
-        _connecting = _tcpClient.Connecting
 
         ' Id, Module and Name are required; Description and Alias may be empty.
         If ClientInfo Is Nothing Then Throw New Exception("El parametro ClientInfo es inválido")
@@ -53,7 +49,6 @@ Public Class CLS_ServerZeroClient
     End Sub
 
     Private Property _clientInfo As Client_Info
-    Private Property _connecting As Boolean
 
 #Region "Enums"
 
@@ -125,7 +120,7 @@ Public Class CLS_ServerZeroClient
         Public Sub New()
             ' Each request gets a new Guid, and a Response links back to it through RequestId.
             Id = Guid.NewGuid().ToString()
-            _RequestDate = Date.SpecifyKind(DateAndTime.Now, DateTimeKind.Utc)
+            _RequestDate = Date.UtcNow
         End Sub
 
         Public Property Id As String
@@ -153,7 +148,7 @@ Public Class CLS_ServerZeroClient
 
         Public Sub New()
             Id = Guid.NewGuid().ToString()
-            _ResponseDate = Date.SpecifyKind(DateAndTime.Now, DateTimeKind.Utc)
+            _ResponseDate = Date.UtcNow
         End Sub
 
         ''' <summary>
@@ -161,7 +156,7 @@ Public Class CLS_ServerZeroClient
         ''' </summary>
         Public Sub New(RequestId As String)
             Id = Guid.NewGuid().ToString()
-            _ResponseDate = Date.SpecifyKind(DateAndTime.Now, DateTimeKind.Utc)
+            _ResponseDate = Date.UtcNow
 
             Me.RequestId = RequestId
         End Sub

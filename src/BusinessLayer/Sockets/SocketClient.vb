@@ -32,7 +32,6 @@ Public Class SocketClient
     Private m_Client As New LORVAVEX.EVRERA.TcpSocket.CLS_Client
     Private m_StoredRequests As New StoredRequests
     Private m_ClientInformation As LORVAVEX.EVRERA.EntityObjects.TcpSocket.ClientInfo
-    Private m_Connecting As Boolean = Me.m_Client.Connecting
 #End Region
 
 #Region "Public Events"
@@ -59,7 +58,7 @@ Public Class SocketClient
 
     Public ReadOnly Property Connecting As Boolean
         Get
-            Return Me.m_Connecting
+            Return Me.m_Client.Connecting
         End Get
     End Property
 
