@@ -111,7 +111,7 @@ Public Class SocketsTests
         End Try
     End Function
 
-    ''' <summary>Accepts one connection, returns what it received and answers with the replies, 200 ms apart.</summary>
+    ''' <summary>Accepts one connection, returns what it received and answers with the replies, 200 ms apart; a Nothing reply closes it.</summary>
     Private Shared Function Serve(listener As TcpListener, ParamArray replies() As String) As Task(Of String)
         Return Task.Run(Function()
                             Using c = listener.AcceptTcpClient()
@@ -120,6 +120,7 @@ Public Class SocketsTests
                                 Dim received = Encoding.ASCII.GetString(buffer, 0, s.Read(buffer, 0, buffer.Length))
                                 For Each reply In replies
                                     Threading.Thread.Sleep(200)
+                                    If reply Is Nothing Then Return received
                                     s.Write(Encoding.ASCII.GetBytes(reply), 0, reply.Length)
                                 Next
                                 Try
@@ -144,6 +145,10 @@ Public Class SocketsTests
             served = Serve(listener, "abc", "de" & Chr(0))
             Assert.Equal("abcde" & Chr(0), CLS_Sockets.MultipleMessage("127.0.0.1", port, 5000, "LIST"))
             Assert.Equal("LIST", Await served)
+
+            served = Serve(listener, "abc", Nothing)
+            Assert.Equal("abc", CLS_Sockets.MultipleMessage("127.0.0.1", port, 5000, "LIST"))
+            Await served
 
             served = Serve(listener)
             Assert.Throws(Of IOException)(Function() CLS_Sockets.SimpleMessage("127.0.0.1", port, 300, "WAIT"))

@@ -100,8 +100,8 @@ Public Class CLS_Sockets
     End Function
 
     ''' <summary>
-    ''' Keeps reading until a chunk ends with a NUL character. For example, chunks "abc" and "de"
-    ''' followed by Chr(0) return "abcde" plus the terminator.
+    ''' Keeps reading until a chunk holds a NUL character or the host closes. For example, chunks
+    ''' "abc" and "de" followed by Chr(0) return "abcde" plus the terminator.
     ''' </summary>
     Public Shared Function MultipleMessage(server As String, Port As Integer, TimeOut As Integer, Message As String) As String
         Dim data As [Byte]()
@@ -126,20 +126,20 @@ Public Class CLS_Sockets
                 client.ReceiveTimeout = TimeOut
                 AllResponse = [String].Empty
                 Dim bytes As Int32
-                ' The terminator is checked only on the last character of each chunk, so it must
-                ' arrive as the final byte of a Read.
+                ' Reading ends at the chunk holding the terminator, or when the host closes the
+                ' connection (a Read of zero bytes).
                 Do
                     bytes = stream.Read(data, 0, data.Length)
                     Response = Encoding.ASCII.GetString(data, 0, bytes)
                     AllResponse = AllResponse + Response
-                Loop Until Response.Substring((Response.Length - 1), 1) = Chr(0)
+                Loop Until bytes = 0 OrElse Response.Contains(Chr(0))
                 Console.WriteLine("Received: {0}", AllResponse)
 
                 'Cerramos las conexiones
                 stream.Close()
                 client.Close()
 
-                ' The returned text still ends with Chr(0).
+                ' The returned text still holds Chr(0), unless the host closed before sending it.
                 tResponse = AllResponse
             End Using
         Catch ex As ArgumentNullException
