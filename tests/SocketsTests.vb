@@ -79,6 +79,7 @@ Public Class SocketsTests
         Dim port = FreePort()
         Dim server As New TestServer
         server.Start(port)
+        server.Start(port) ' a restart on the same port replaces the running server
         ' Connected first and never sends its ClientInfo, so it has no Name.
         Dim bare As New TcpClient("127.0.0.1", port)
         Dim client As New SocketClient(New ClientInfo With {.Id = "caja-1", .Module = "Ventas", .Name = "Caja"})

@@ -79,10 +79,11 @@ Public Class SocketServer
     Public Sub Start(port As Integer)
         Try
             _Port = port
-            ' The handler is removed from the previous server before it is replaced, so calling
-            ' Start again does not leave the old handler attached.
+            ' The handler is removed from the previous server and that server stopped before it is
+            ' replaced, so calling Start again leaves neither the old handler nor its port behind.
             If Server IsNot Nothing Then
                 RemoveHandler Server.SocketAccepted, AddressOf Client_Accepted
+                Server.Stop()
             End If
             Server = New LORVAVEX.EVRERA.TcpSocket.CLS_Server
             AddHandler Server.SocketAccepted, AddressOf Client_Accepted
