@@ -77,8 +77,12 @@ Public Class CLS_Server
                 ' The handler runs later on the captured context, not inside this callback.
                 _SyncContext.Post(Sub() RaiseEvent SocketAccepted(Me, New SocketAcceptedEventHandler(_SocketAccepted)), Me)
             End If
-            ' The next accept is started only after this one succeeds, so any exception stops
-            ' accepting for good.
+            ' The next accept is started after this one succeeds, or after a connection reset or
+            ' aborted before it was accepted; any other exception (Stop closing the listener)
+            ' stops accepting.
+            Listener.BeginAccept(AddressOf _AcceptCallBack, Nothing)
+        Catch ex As SocketException When _Listening AndAlso (ex.SocketErrorCode = SocketError.ConnectionReset OrElse ex.SocketErrorCode = SocketError.ConnectionAborted)
+            Console.WriteLine(ex.Message)
             Listener.BeginAccept(AddressOf _AcceptCallBack, Nothing)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
