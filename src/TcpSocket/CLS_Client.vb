@@ -31,6 +31,8 @@ Namespace TcpSocket
             ''' </summary>
             Public buffer(BufferSize) As Byte
             Public MessageBuilder As New Text.StringBuilder()
+            ' Keeps the bytes of a character split between two reads until the rest arrives.
+            Public Decoder As Text.Decoder = Text.Encoding.UTF8.GetDecoder()
         End Class
 
         'Declara las instancias de funciones a utilizar
@@ -68,7 +70,7 @@ Namespace TcpSocket
             'Rutina para conectar el servidor
             If (Not m_Connecting) Then
                 m_Client = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-                m_ClientThread = New Threading.Thread(Sub() ConnectToServer(HostName, Port, ReconnectionTime))
+                m_ClientThread = New Threading.Thread(Sub() ConnectToServer(HostName, Port, ReconnectionTime)) With {.IsBackground = True}
                 m_ClientThread.Start()
                 m_Connecting = True
             End If
@@ -77,8 +79,7 @@ Namespace TcpSocket
         Private Sub ConnectToServer(ByVal HostName As String, ByVal Port As Integer, ByVal ReconnectionTime As Integer)
             Dim State As New StateObject
             State.workSocket = m_Client
-            ' Starts as True, so the first pass does not call Shutdown on a socket that never
-            ' connected.
+            ' Starts as True, so the first pass does not replace a socket that never connected.
             isDisconnected = True
 
             While True
@@ -90,10 +91,12 @@ Namespace TcpSocket
                     If (Not m_Client.Connected) Then
                         'Desconecta si no está conectado
                         If (Not isDisconnected) Then
-                            m_Client.Shutdown(SocketShutdown.Both)
-                            ' Disconnect(True) keeps the socket reusable, so the next BeginConnect
-                            ' can run on the same instance.
-                            m_Client.Disconnect(True)
+                            ' A socket whose connection dropped cannot connect to the same endpoint
+                            ' again, so it is closed and a new one, with new state, takes its place.
+                            m_Client.Close()
+                            m_Client = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+                            State = New StateObject
+                            State.workSocket = m_Client
                             isDisconnected = True
                         End If
 
@@ -170,19 +173,27 @@ Namespace TcpSocket
                 Dim handler As Socket = State.workSocket
                 'Finaliza la recepción asincrónica y graba la cantidad de bytes obtenidos
                 Dim bytesRead As Integer = handler.EndReceive(ar)
-                If bytesRead > 0 Then State.MessageBuilder.Append(Text.Encoding.UTF8.GetString(State.buffer, 0, bytesRead))
+                ' Zero bytes means the server closed the connection. Closing the socket ends this
+                ' receive chain and lets the connection thread connect again.
+                If bytesRead = 0 Then
+                    handler.Close()
+                    Return
+                End If
+                Dim chars(State.Decoder.GetCharCount(State.buffer, 0, bytesRead)) As Char
+                State.MessageBuilder.Append(chars, 0, State.Decoder.GetChars(State.buffer, 0, bytesRead, chars, 0))
 
-                ' Buffered text is flushed whenever nothing more is pending. It is split on CRLF,
-                ' and empty lines are dropped.
+                ' Buffered lines are flushed whenever nothing more is pending. The text is split on
+                ' CRLF and empty lines are dropped; the piece after the last CRLF is a line not yet
+                ' complete, so it stays in the builder until the rest of it arrives.
                 If handler.Available <= 0 Then
-                    Dim arrMessages() As String = State.MessageBuilder.ToString().Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim arrMessages() As String = State.MessageBuilder.ToString().Split(New String() {vbCrLf}, StringSplitOptions.None)
                     'Muestra el mensaje leído
-                    For Each ReceivedMessage In arrMessages
+                    For Each ReceivedMessage In arrMessages.Take(arrMessages.Length - 1)
                         ' The For Each variable is fresh each pass, so each posted lambda raises
                         ' its own message.
-                        If OnReceiveEvent IsNot Nothing Then Context.Post(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me)
+                        If ReceivedMessage <> "" AndAlso OnReceiveEvent IsNot Nothing Then Context.Post(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me)
                     Next
-                    State.MessageBuilder.Clear()
+                    State.MessageBuilder.Clear().Append(arrMessages.Last())
                 End If
 
                 'Graba el inicio de la siguente comunicación
