@@ -35,7 +35,11 @@ Public Class SocketsTests
         Dim connected, disconnected As Boolean
         AddHandler server.SocketAccepted, Sub(s, e)
                                               Dim c As New CLS_ConnectedClient(e.AcceptedClient)
-                                              AddHandler c.OnReceive, Sub(sender, m) atServer.Enqueue(m)
+                                              AddHandler c.OnReceive, Sub(sender, m)
+                                                                          ' A slow handler: the next message waits for it.
+                                                                          If m = "uno" Then Threading.Thread.Sleep(200)
+                                                                          atServer.Enqueue(m)
+                                                                      End Sub
                                               AddHandler c.OnDisconnected, Sub(sender) disconnected = True
                                               accepted = c
                                           End Sub
@@ -50,10 +54,37 @@ Public Class SocketsTests
             client.Send("dos")
             Assert.True(Await WaitFor(Function() atServer.Count = 2))
             Assert.Equal({"dos", "uno"}, atServer.OrderBy(Function(m) m))
+            Assert.Equal({"uno", "dos"}, atServer)
+            ' A line in two writes, the ñ's two bytes split between them, arrives whole.
+            Dim line = Encoding.UTF8.GetBytes("año" & vbCrLf)
+            accepted.ClientSocket.Send(line, 2, SocketFlags.None)
+            Await Task.Delay(200)
+            accepted.ClientSocket.Send(line, 2, line.Length - 2, SocketFlags.None)
             accepted.Send("tres")
-            Assert.True(Await WaitFor(Function() atClient.Contains("tres")))
+            Assert.True(Await WaitFor(Function() atClient.Contains("tres") AndAlso atClient.Contains("año")))
+            Assert.Equal(2, atClient.Count)
+            ' The server ends the connection: the client connects again.
+            Dim first = accepted
+            first.Close()
+            Assert.True(Await WaitFor(Function() accepted IsNot first AndAlso client.IsConnected))
+            disconnected = False
+            client.Send("cuatro")
+            Assert.True(Await WaitFor(Function() atServer.Contains("cuatro")))
             client.Disconnect()
             Assert.True(Await WaitFor(Function() disconnected))
+            ' The same split line from a raw client; then, while the slow handler holds "uno", a
+            ' last line and the close arrive together.
+            Dim last = accepted
+            Using raw As New TcpClient("127.0.0.1", port)
+                Assert.True(Await WaitFor(Function() accepted IsNot last))
+                raw.GetStream().Write(line, 0, 2)
+                Await Task.Delay(200)
+                Dim rest = line.Skip(2).Concat(Encoding.UTF8.GetBytes("uno" & vbCrLf)).ToArray()
+                raw.GetStream().Write(rest, 0, rest.Length)
+                Await Task.Delay(50)
+                raw.GetStream().Write(Encoding.UTF8.GetBytes("fin" & vbCrLf), 0, 5)
+            End Using
+            Assert.True(Await WaitFor(Function() atServer.Contains("año") AndAlso atServer.Contains("fin")))
         Finally
             client.Disconnect()
             server.Stop()

@@ -20,6 +20,8 @@ Namespace TcpSocket
             Public Const BufferSize As Integer = 1024
             Public buffer(BufferSize) As Byte
             Public MessageBuilder As New Text.StringBuilder()
+            ' Keeps the bytes of a character split between two reads until the rest arrives.
+            Public Decoder As Text.Decoder = Text.Encoding.UTF8.GetDecoder()
         End Class
 
         Private Context As Threading.SynchronizationContext
@@ -40,7 +42,8 @@ Namespace TcpSocket
             m_EndPoint = CType(ClientSocket.RemoteEndPoint, IPEndPoint)
 
             ' Events go to the context current when this is constructed. With none current, a
-            ' default context is used, which posts to the thread pool.
+            ' default context is used: OnReceive handlers then run on the receiving thread, and
+            ' OnDisconnected is posted to the thread pool.
             Context = System.ComponentModel.AsyncOperationManager.SynchronizationContext
             Dim State As New StateObject
             State.workSocket = ClientSocket
@@ -137,22 +140,26 @@ Namespace TcpSocket
                 'Finaliza la recepción asincrónica y graba la cantidad de bytes obtenidos
                 Dim bytesRead As Integer = handler.EndReceive(ar)
 
-                ' Readable with zero bytes available means the peer closed. Throwing routes this
-                ' into the disconnect handling below.
-                If (Not isConnected(handler)) Then Throw New Exception("Peer ended conversation")
+                Dim chars(State.Decoder.GetCharCount(State.buffer, 0, bytesRead)) As Char
+                State.MessageBuilder.Append(chars, 0, State.Decoder.GetChars(State.buffer, 0, bytesRead, chars, 0))
 
-                If bytesRead > 0 Then State.MessageBuilder.Append(Text.Encoding.UTF8.GetString(State.buffer, 0, bytesRead))
-
+                ' The piece after the last CRLF is a line not yet complete: it stays in the builder
+                ' until the rest of it arrives.
                 If handler.Available <= 0 Then
-                    Dim arrMessages() As String = State.MessageBuilder.ToString().Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim arrMessages() As String = State.MessageBuilder.ToString().Split(New String() {vbCrLf}, StringSplitOptions.None)
                     'Muestra el mensaje leído
-                    For Each ReceivedMessage In arrMessages
-                        ' Each posted lambda captures its own loop variable, so messages arrive in
-                        ' order and distinct.
-                        If OnReceiveEvent IsNot Nothing Then Context.Post(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me)
+                    For Each ReceivedMessage In arrMessages.Take(arrMessages.Length - 1)
+                        ' Send returns only when the handler has run (on the default context it runs
+                        ' here), so messages arrive in order and distinct.
+                        If ReceivedMessage <> "" AndAlso OnReceiveEvent IsNot Nothing Then Context.Send(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me)
                     Next
-                    State.MessageBuilder.Clear()
+                    State.MessageBuilder.Clear().Append(arrMessages.Last())
                 End If
+
+                ' Readable with zero bytes available means the peer closed. Checked once the bytes
+                ' read are handled, so a last line sent just before closing is raised. Throwing
+                ' routes this into the disconnect handling below.
+                If (Not isConnected(handler)) Then Throw New Exception("Peer ended conversation")
 
                 'Graba el inicio de la siguente comunicación
                 handler.BeginReceive(State.buffer, 0, StateObject.BufferSize, SocketFlags.None, AddressOf ReceiveCallback, State)
