@@ -35,7 +35,11 @@ Public Class SocketsTests
         Dim connected, disconnected As Boolean
         AddHandler server.SocketAccepted, Sub(s, e)
                                               Dim c As New CLS_ConnectedClient(e.AcceptedClient)
-                                              AddHandler c.OnReceive, Sub(sender, m) atServer.Enqueue(m)
+                                              AddHandler c.OnReceive, Sub(sender, m)
+                                                                          ' A slow handler: the next message waits for it.
+                                                                          If m = "uno" Then Threading.Thread.Sleep(200)
+                                                                          atServer.Enqueue(m)
+                                                                      End Sub
                                               AddHandler c.OnDisconnected, Sub(sender) disconnected = True
                                               accepted = c
                                           End Sub
@@ -50,10 +54,37 @@ Public Class SocketsTests
             client.Send("dos")
             Assert.True(Await WaitFor(Function() atServer.Count = 2))
             Assert.Equal({"dos", "uno"}, atServer.OrderBy(Function(m) m))
+            Assert.Equal({"uno", "dos"}, atServer)
+            ' A line in two writes, the ñ's two bytes split between them, arrives whole.
+            Dim line = Encoding.UTF8.GetBytes("año" & vbCrLf)
+            accepted.ClientSocket.Send(line, 2, SocketFlags.None)
+            Await Task.Delay(200)
+            accepted.ClientSocket.Send(line, 2, line.Length - 2, SocketFlags.None)
             accepted.Send("tres")
-            Assert.True(Await WaitFor(Function() atClient.Contains("tres")))
+            Assert.True(Await WaitFor(Function() atClient.Contains("tres") AndAlso atClient.Contains("año")))
+            Assert.Equal(2, atClient.Count)
+            ' The server ends the connection: the client connects again.
+            Dim first = accepted
+            first.Close()
+            Assert.True(Await WaitFor(Function() accepted IsNot first AndAlso client.IsConnected))
+            disconnected = False
+            client.Send("cuatro")
+            Assert.True(Await WaitFor(Function() atServer.Contains("cuatro")))
             client.Disconnect()
             Assert.True(Await WaitFor(Function() disconnected))
+            ' The same split line from a raw client; then, while the slow handler holds "uno", a
+            ' last line and the close arrive together.
+            Dim last = accepted
+            Using raw As New TcpClient("127.0.0.1", port)
+                Assert.True(Await WaitFor(Function() accepted IsNot last))
+                raw.GetStream().Write(line, 0, 2)
+                Await Task.Delay(200)
+                Dim rest = line.Skip(2).Concat(Encoding.UTF8.GetBytes("uno" & vbCrLf)).ToArray()
+                raw.GetStream().Write(rest, 0, rest.Length)
+                Await Task.Delay(50)
+                raw.GetStream().Write(Encoding.UTF8.GetBytes("fin" & vbCrLf), 0, 5)
+            End Using
+            Assert.True(Await WaitFor(Function() atServer.Contains("año") AndAlso atServer.Contains("fin")))
         Finally
             client.Disconnect()
             server.Stop()
@@ -79,6 +110,7 @@ Public Class SocketsTests
         Dim port = FreePort()
         Dim server As New TestServer
         server.Start(port)
+        server.Start(port) ' a restart on the same port replaces the running server
         ' Connected first and never sends its ClientInfo, so it has no Name.
         Dim bare As New TcpClient("127.0.0.1", port)
         Dim client As New SocketClient(New ClientInfo With {.Id = "caja-1", .Module = "Ventas", .Name = "Caja"})
@@ -86,6 +118,7 @@ Public Class SocketsTests
         Try
             Assert.True(Await WaitFor(Function() server.GetConnectedClientsCount() = 1))
             client.Connect("127.0.0.1", port)
+            Assert.True(client.Connecting)
             Assert.True(Await WaitFor(Function() server.Informed.Count = 1))
             Dim connected As CLS_ConnectedClient = server.Informed.First()
             Assert.Equal("Ventas", connected.Module)
@@ -110,7 +143,7 @@ Public Class SocketsTests
         End Try
     End Function
 
-    ''' <summary>Accepts one connection, returns what it received and answers with the replies, 200 ms apart.</summary>
+    ''' <summary>Accepts one connection, returns what it received and answers with the replies, 200 ms apart; a Nothing reply closes it.</summary>
     Private Shared Function Serve(listener As TcpListener, ParamArray replies() As String) As Task(Of String)
         Return Task.Run(Function()
                             Using c = listener.AcceptTcpClient()
@@ -119,6 +152,7 @@ Public Class SocketsTests
                                 Dim received = Encoding.ASCII.GetString(buffer, 0, s.Read(buffer, 0, buffer.Length))
                                 For Each reply In replies
                                     Threading.Thread.Sleep(200)
+                                    If reply Is Nothing Then Return received
                                     s.Write(Encoding.ASCII.GetBytes(reply), 0, reply.Length)
                                 Next
                                 Try
@@ -144,6 +178,10 @@ Public Class SocketsTests
             Assert.Equal("abcde" & Chr(0), CLS_Sockets.MultipleMessage("127.0.0.1", port, 5000, "LIST"))
             Assert.Equal("LIST", Await served)
 
+            served = Serve(listener, "abc", Nothing)
+            Assert.Equal("abc", CLS_Sockets.MultipleMessage("127.0.0.1", port, 5000, "LIST"))
+            Await served
+
             served = Serve(listener)
             Assert.Throws(Of IOException)(Function() CLS_Sockets.SimpleMessage("127.0.0.1", port, 300, "WAIT"))
             Await served
@@ -164,6 +202,7 @@ Public Class SocketsTests
         Dim dos As New SZ(New SZ.Client_Info With {.Id = "2", .Module = "Ventas", .Name = "Dos"})
         Dim status As New ConcurrentQueue(Of SZ.eStatus), monitoring As New ConcurrentQueue(Of Boolean)
         Dim received As SZ.Request = Nothing, answer As SZ.Response = Nothing
+        Dim zone = Environment.GetEnvironmentVariable("TZ")
         AddHandler uno.OnStatusChange, Sub(s) status.Enqueue(s)
         AddHandler uno.OnMonitoring, Sub(m) monitoring.Enqueue(m.IsMonitoring)
         AddHandler uno.OnResponse, Sub(s, r) answer = r
@@ -174,22 +213,30 @@ Public Class SocketsTests
         Try
             Assert.StartsWith("listening", relay.StandardOutput.ReadLine())
             uno.Connect("127.0.0.1", port)
+            Assert.True(uno.Connecting)
             Assert.True(Await WaitFor(Function() status.Contains(SZ.eStatus.CONECTADO)))
             dos.Connect("127.0.0.1", port)
             Assert.True(Await WaitFor(Function() status.Contains(SZ.eStatus.MONITOREANDO)))
 
+            ' Made under UTC-6, the request and its answer still carry UTC times.
+            Environment.SetEnvironmentVariable("TZ", "America/Mexico_City")
+            TimeZoneInfo.ClearCachedData()
             Dim request As New SZ.Request With {.ResquestType = SZ.eRequestType.ESTATUS, .Data = "ping"}
             uno.SendRequest(request)
             Assert.True(Await WaitFor(Function() answer IsNot Nothing))
             Assert.Equal(request.Id, received.Id)
             Assert.Equal(request.Id, answer.RequestId)
             Assert.Equal("pong ping", answer.Data)
+            Assert.InRange(received.RequestDate, Date.UtcNow.AddMinutes(-1), Date.UtcNow)
+            Assert.InRange(answer.ResponseDate, Date.UtcNow.AddMinutes(-1), Date.UtcNow)
 
             dos.Disconnect()
             Assert.True(Await WaitFor(Function() monitoring.Count = 2))
             Assert.Equal({True, False}, monitoring.ToArray())
             Assert.Equal({SZ.eStatus.DESCONECTADO, SZ.eStatus.CONECTADO, SZ.eStatus.MONITOREANDO, SZ.eStatus.CONECTADO}, status.ToArray())
         Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
             uno.Disconnect()
             dos.Disconnect()
             If Not relay.HasExited Then relay.Kill()
