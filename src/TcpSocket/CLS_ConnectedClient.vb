@@ -149,9 +149,11 @@ Namespace TcpSocket
                     Dim arrMessages() As String = State.MessageBuilder.ToString().Split(New String() {vbCrLf}, StringSplitOptions.None)
                     'Muestra el mensaje leído
                     For Each ReceivedMessage In arrMessages.Take(arrMessages.Length - 1)
-                        ' Send returns only when the handler has run (on the default context it runs
-                        ' here), so messages arrive in order and distinct.
-                        If ReceivedMessage <> "" AndAlso OnReceiveEvent IsNot Nothing Then Context.Send(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me)
+                        ' The default context would post each message to the thread pool, in any
+                        ' order, so there Send runs the handler here; a UI context runs its posts in
+                        ' order. Either way messages arrive in order and distinct.
+                        If ReceivedMessage = "" OrElse OnReceiveEvent Is Nothing Then Continue For
+                        If Context.GetType() Is GetType(Threading.SynchronizationContext) Then Context.Send(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me) Else Context.Post(Sub() RaiseEvent OnReceive(Me, ReceivedMessage), Me)
                     Next
                     State.MessageBuilder.Clear().Append(arrMessages.Last())
                 End If
