@@ -4,7 +4,8 @@ Imports System.Windows.Forms
 Imports LORVAVEX.EVRERA
 
 ''' <summary>
-''' The piece of the notes and FAQ area that runs without [GLOBAL]: the printed sheet of a comment.
+''' The pieces of the notes and FAQ area that run without [GLOBAL]: the printed sheet of a comment,
+''' and Preguntar answering an entry and printing a new one.
 ''' </summary>
 Public Class NotesTests
 
@@ -55,6 +56,60 @@ Public Class NotesTests
             Dim longOne = Pages(sheet)
             Assert.True(longOne.Count > 1)
             Assert.Equal(longOne.Count, Pages(sheet).Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreguntarAnswersAnEntryAndKeepsTheAnswerWhenTheSaveFails()
+        ' As Preguntas hands over a listed entry that nobody has answered yet.
+        Dim t As New DataTable("ALL_")
+        For Each c In "Tipo,Asunto,Alias,Descripcion_Alias,Comentario,Hora_Inicio,Iniciales_Captura,Usuario_Captura,Nombre_Asignado,Iniciales_Reporta,Nombre_Reporta,Respuesta,Email,Iniciales_Asignado".Split(","c)
+            t.Columns.Add(c)
+        Next
+        t.Columns.Add("Folio", GetType(Integer))
+        t.Columns.Add("Etapa", GetType(Integer))
+        t.Columns.Add("Hora_Captura", GetType(Date))
+        Dim row = t.Rows.Add("Pregunta", "Conciliación", "21", "Bancos", "El saldo no cuadra.", "09:05:07")
+        row("Folio") = 42 : row("Etapa") = 1
+        Using boxes As New MessageBoxes, f As New Forms.Preguntar With {.Fila = row, .Columnas = t.Columns, .AllowAnswerEdit = True,
+                .userInitials = "AB", .userName = "Ana Bravo", .userLevel = "Administrador"}
+            f.Show()
+            Activate(f)
+            ' Blank recorder and reporter take the current user and the topic.
+            Assert.Equal({"AB", "Ana Bravo", "21", "Bancos", "", ""},
+                         {Ctl(Of TextBox)(f, "txtInicialesCapturo").Text, Ctl(Of Label)(f, "lblNombreCapturo").Text,
+                          Ctl(Of TextBox)(f, "txtUsuarioReporta").Text, Ctl(Of Label)(f, "lblNombreReporta").Text,
+                          Ctl(Of TextBox)(f, "txtRespuesta").Text, Ctl(Of TextBox)(f, "txtEmail").Text})
+            Ctl(Of TextBox)(f, "txtEmail").Text = "ana@example.com"
+            Ctl(Of TextBox)(f, "txtRespuesta").Text = "Se corrigió la fecha del depósito."
+            ' The database is out of reach ([GLOBAL] cannot initialise): the dialog says so and stays open.
+            Ctl(Of Button)(f, "btnEditar").PerformClick()
+            Pump()
+            Assert.StartsWith("Error al intentar actualizar el comentario: ", Assert.Single(boxes.Texts))
+            Assert.False(f.IsDisposed)
+            Assert.Equal("Se corrigió la fecha del depósito.", Ctl(Of TextBox)(f, "txtRespuesta").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreguntarPrintsANewEntryBeforeItHasAFolio()
+        Using f As New Forms.Preguntar With {.Editar = True, .userInitials = "AB"}
+            Ctl(Of TextBox)(f, "txtAsunto").Text = "Conciliación"
+            Dim printed As Forms.Comment = Nothing, asunto As String = Nothing
+            Using closer As New Timer With {.Interval = 50, .Enabled = True}
+                AddHandler closer.Tick, Sub()
+                                            For Each sheet In Application.OpenForms.OfType(Of Forms.Comment)().ToList()
+                                                printed = sheet
+                                                asunto = sheet.__n5dc4cc12414593e56d065ea8.Text
+                                                sheet.Close()
+                                            Next
+                                        End Sub
+                ' A click on Imprimir, as the button gives it.
+                GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Ctl(Of Button)(f, "btnImprimir"), {EventArgs.Empty})
+            End Using
+            Assert.Equal(0, printed.qFolio)
+            Assert.Equal("Conciliación", asunto)
+            Assert.Equal("AB", printed.userInitials)
         End Using
     End Sub
 

@@ -383,8 +383,8 @@ Partial Public Class Preguntar
                             Fila(i) = 0
 
                         Case "System.String"
-                            ' Null text columns show this placeholder text instead of being blank.
-                            Fila(i) = "01/01/1900"
+                            ' Null text columns show blank, so the blank checks below can fire.
+                            Fila(i) = String.Empty
 
                     End Select
 
@@ -671,8 +671,8 @@ Partial Public Class Preguntar
     End Sub
 
     ''' <summary>
-    ''' Returns False only when validation fails. A zero-row update or a caught exception still
-    ''' returns True after its message, and the form closes.
+    ''' Returns False when validation fails or the update throws, so the form stays open with the
+    ''' answer. A zero-row update still returns True after its message, and the form closes.
     ''' </summary>
     Private Function ActualizarComentario() As Boolean
 
@@ -696,12 +696,11 @@ Partial Public Class Preguntar
                 Exit Function
             End If
 
-            ' The column names do not match the control names. Nombre_Usuario takes the reporter
-            ' box, Iniciales_Reporta and Nombre_Envio take the recorder, and Comentario is
-            ' overwritten with the answer text.
+            ' The column names do not match the control names. Nombre_Usuario and Iniciales_Reporta
+            ' take the reporter box, Nombre_Envio takes the recorder, and Respuesta the answer text.
             Dim sentencia As String = "Update ALL_ SET Nombre_Usuario = @NombreUsuario, Nombre_Reporta = @NombreReporta, " + _
              "Iniciales_Reporta = @InicialesReporta, Nombre_Envio = @NombreEnvio, Hora_Reporta = @HoraReporta, " + _
-             "Email = @Email, Comentario = @Comentario"
+             "Email = @Email, Respuesta = @Respuesta"
             ' Etapa is set to 2 only when the solved box is checked. Otherwise it keeps its value.
             If Me.chkSolucionado.Checked Then sentencia += ", Etapa  = 2"
             sentencia += " Where Folio= @Folio;"
@@ -711,12 +710,12 @@ Partial Public Class Preguntar
                 Using cmd As New SqlCommand(sentencia, conexion)
                     cmd.Parameters.AddWithValue("@NombreUsuario", Me.txtUsuarioReporta.Text.Trim)
                     cmd.Parameters.AddWithValue("@NombreReporta", Me.lblNombreReporta.Text.Trim)
-                    cmd.Parameters.AddWithValue("@InicialesReporta", Me.txtInicialesCapturo.Text.Trim)
+                    cmd.Parameters.AddWithValue("@InicialesReporta", Me.txtUsuarioReporta.Text.Trim)
                     cmd.Parameters.AddWithValue("@NombreEnvio", Me.lblNombreCapturo.Text.Trim)
                     ' Hora_Reporta is sent as text in the format dd/MM/yyyy HH:mm:ss.
                     cmd.Parameters.AddWithValue("@HoraReporta", Format(Now, "dd/MM/yyyy HH:mm:ss"))
                     cmd.Parameters.AddWithValue("@Email", Me.txtEmail.Text.Trim)
-                    cmd.Parameters.AddWithValue("@Comentario", Me.txtRespuesta.Text.Trim)
+                    cmd.Parameters.AddWithValue("@Respuesta", Me.txtRespuesta.Text.Trim)
                     cmd.Parameters.AddWithValue("@Folio", Me.txtFolio.Text.Trim)
                     conexion.Open()
                     filasAfectadas = cmd.ExecuteNonQuery()
@@ -729,6 +728,7 @@ Partial Public Class Preguntar
 
         Catch ex As Exception
             MessageBox.Show("Error al intentar actualizar el comentario: " + ex.Message + " " + ex.StackTrace)
+            Return False
         End Try
 
         ActualizarComentario = True
@@ -839,8 +839,8 @@ Partial Public Class Preguntar
         ventana.__n09c1ba95dfb626ac83c6a6bb.Text = Me.lblNombreReporta.Text.Trim
         ventana.__nbc4cf073f80e64f9b22dfb2c.Text = Me.txtEmail.Text.Trim
         ventana.__ndf7d91d61ef61fb575f2d6c8.Text = Me.txtRespuesta.Text.Trim
-        ' CInt requires txtFolio to hold a number, otherwise it throws.
-        ventana.qFolio = CInt(Me.txtFolio.Text)
+        ' A new entry has no folio yet, so its sheet prints folio 0.
+        ventana.qFolio = CInt(Val(Me.txtFolio.Text))
         ventana.userInitials = Me.userInitials
         ventana.ShowDialog()
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
