@@ -244,6 +244,12 @@ Public Class DialogTests
             Assert.Empty(boxes.Texts)
             Assert.Equal({"Luz", "Agua"}, Column(f.Tabla, "Concepto"))
             Assert.Equal(GetType(Integer), f.Tabla.Columns("Id").DataType)
+            ' A subquery, a literal in lower case and ORDER BY: the count is that of the query itself.
+            f = New frmLlenaTabla("select Id, Concepto, (select max(Id) from LlenaTabla) as Ultimo from LlenaTabla where Concepto <> 'Luz' order by Id desc", conn)
+            ShowDialog(f, Sub() Activate(f))
+            Assert.Empty(boxes.Texts)
+            Assert.Equal({"Agua", "Renta"}, Column(f.Tabla, "Concepto"))
+            Assert.Equal(2, Ctl(Of ProgressBar)(f, "ProgressBar1").Maximum)
         End Using
     End Sub
 

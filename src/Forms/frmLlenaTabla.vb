@@ -98,9 +98,12 @@ Public Class frmLlenaTabla
             Try : AppActivate(Process.GetCurrentProcess.Id) : Catch : End Try
 
             Dim l_cnConexion_1 As New SqlClient.SqlConnection(m_ConnString)
-            ' The count reuses the text from the first FROM of the upper-cased query. For example,
-            ' "select a from t where x=1" becomes "SELECT COUNT(*) FROM T WHERE X=1 ".
-            Dim l_cmCommand_1 As New SqlClient.SqlCommand("SELECT COUNT(*) " & Mid(m_Query.Trim.ToUpper, InStr(m_Query.Trim.ToUpper, "FROM")) & " ", l_cnConexion_1)
+            ' The count wraps the query as written, less a closing ORDER BY (its parentheses balance),
+            ' which SQL Server refuses in a derived table. For example, "select a from t order by a"
+            ' becomes "SELECT COUNT(*) FROM (select a from t ) AS T".
+            Dim l_Query As String = m_Query.Trim, l_Order As Integer = InStrRev(l_Query.ToUpper, "ORDER BY")
+            If l_Order > 0 AndAlso Split(Mid(l_Query, l_Order), "(").Length = Split(Mid(l_Query, l_Order), ")").Length Then l_Query = l_Query.Substring(0, l_Order - 1)
+            Dim l_cmCommand_1 As New SqlClient.SqlCommand("SELECT COUNT(*) FROM (" & l_Query & ") AS T", l_cnConexion_1)
             l_cnConexion_1.Open()
 
             'Activamos la Barra de Progreso
