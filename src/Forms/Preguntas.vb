@@ -24,6 +24,7 @@ Public Class Preguntas
             dap.Fill(dsConsultas)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
         Dim numColumnas As Integer = encabezados.Length
@@ -106,7 +107,7 @@ Public Class Preguntas
     ''' </summary>
     Private Sub grdConsultas_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles grdConsultas.DoubleClick, btnCancelar.Click
         'Si la consulta si devuelve mas de 0 filas entonces....
-        If Me.dsConsultas.Tables(0).Rows.Count <> 0 AndAlso Me.dsConsultas.Tables(0).Rows.Count >= Me.grdConsultas.CurrentRowIndex Then
+        If Me.dsConsultas.Tables.Count <> 0 AndAlso Me.dsConsultas.Tables(0).Rows.Count <> 0 AndAlso Me.dsConsultas.Tables(0).Rows.Count >= Me.grdConsultas.CurrentRowIndex Then
             With New Forms.Preguntar
                 .Fila = Me.dsConsultas.Tables(0).Rows(Me.grdConsultas.CurrentRowIndex)
                 .Columnas = Me.dsConsultas.Tables(0).Columns
@@ -187,7 +188,7 @@ Public Class Preguntas
     Private Sub btnTodas_Click_1()
         ' No client join and no initials filter are applied, so every user sees all questions
         ' here.
-        Me.LlenarGrid("SELECT IdPreg, Titulo, Mensaje, Fecha FROM preguntas ORDER BY Fecha + Hora", New String() {"ID", "Título", "Pregunta", "Fecha", "Cliente"})
+        Me.LlenarGrid("SELECT IdPreg, Titulo, Mensaje, Fecha FROM preguntas ORDER BY Fecha + Hora", New String() {"ID", "Título", "Pregunta", "Fecha"})
         Me.Width = 590
         Me.Height = 428
         Me.grpConsultas.Text = "События"
