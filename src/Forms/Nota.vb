@@ -13,6 +13,7 @@ Namespace Forms
         Private m_data As CLS_DATA
         Private m_dset As DataSet
         Private m_update As Boolean = False
+        Private m_msg As String = String.Empty
         Public Sub New(ByVal ctrl As Control)
             MyBase.New()
             InitializeComponent()
@@ -38,7 +39,7 @@ Namespace Forms
             MyBase.New()
             InitializeComponent()
             m_controlparent = ctrl
-            Me.tb_nota.Text = msg
+            m_msg = msg
             Me.ShowInTaskbar = False
         End Sub
         Private Sub btn_cancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn_cancel.Click
@@ -73,8 +74,9 @@ Namespace Forms
             End If
 
 
-            ' Cleared first so a field with no saved note opens empty.
-            Me.tb_nota.Text = String.Empty
+            ' Starts from the constructor's message (empty when none given), so a field with no saved
+            ' note opens with it.
+            Me.tb_nota.Text = m_msg
             m_frmname = m_controlparent.FindForm().Name
             ' The index is appended so one control can hold several notes. For example, "grid"
             ' with index "3" is keyed as "grid3". With no index the key is the plain control name.
