@@ -103,8 +103,10 @@ Public Class frmFAQSubjects
 
             'Llenamos Propiedades
             Nueva_Celda.Item("ASUNTO") = txtNewSubject.Text.Trim
-            ' New rows get a random ID from 1000 to 9999, since Next excludes its upper bound.
-            Nueva_Celda.Item("ID_ASUNTO") = l_Random.Next(1000, 10000)
+            ' New rows get a random ID from 1000 to 9999, since Next excludes its upper bound, drawn
+            ' again while a row already holds it.
+            Do : Nueva_Celda.Item("ID_ASUNTO") = l_Random.Next(1000, 10000)
+            Loop While m_DataTable.Select("ID_ASUNTO = " & Nueva_Celda.Item("ID_ASUNTO")).Length > 0
 
             'Agregamos
             m_DataTable.Rows.Add(Nueva_Celda)
