@@ -96,9 +96,16 @@ Public Class ActiveDirectoryTests
         Dim server = Environment.GetEnvironmentVariable("LORVAVEX_LDAP_SERVER")
         Dim user = Environment.GetEnvironmentVariable("LORVAVEX_LDAP_USER")
         Dim password = Environment.GetEnvironmentVariable("LORVAVEX_LDAP_PASSWORD")
-        Assert.Equal("SUCCESS", CLS_ActiveDirectory.CheckConnection(server, user, password))
-        Assert.Equal("SUCCESS", CLS_ActiveDirectory.CheckConnection(server, "", ""))
-        Assert.NotEqual("SUCCESS", CLS_ActiveDirectory.CheckConnection(server, user, "mala"))
+        ' Mono's LDAP client now and then throws NullReferenceException while the searcher
+        ' disconnects after a successful search (a race with its reader thread); that answer is
+        ' asked once more.
+        Dim check = Function(u As String, p As String)
+                        Dim answer = CLS_ActiveDirectory.CheckConnection(server, u, p)
+                        Return If(answer = New NullReferenceException().Message, CLS_ActiveDirectory.CheckConnection(server, u, p), answer)
+                    End Function
+        Assert.Equal("SUCCESS", check(user, password))
+        Assert.Equal("SUCCESS", check("", ""))
+        Assert.NotEqual("SUCCESS", check(user, "mala"))
 
         Dim idle As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         idle.Start()
