@@ -22,6 +22,8 @@ Public Class SqlHelper
     End Property
 
     Public Shared Function GetCHKConnections(ConnectionString As String) As Tuple(Of SqlConnection, SqlTransaction)
+        ' With no shared connections set, none matches.
+        If CHKConnections Is Nothing Then Return Nothing
 
         Dim vsDatabase As String
         Dim vnStart As Integer
@@ -76,7 +78,7 @@ Public Class SqlHelper
             If Not String.IsNullOrEmpty(SelectStatement) AndAlso Not String.IsNullOrEmpty(ConnectionString) Then
                 Dim oDS As New DataTable
 
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+                Dim TC = GetCHKConnections(ConnectionString)
                 If TC IsNot Nothing Then
                     Using oCmd As New SqlCommand(SelectStatement, TC.Item1, TC.Item2) With {.CommandTimeout = CommandTimeout}, oAdap As New SqlDataAdapter(oCmd)
                         AddParameters(oCmd, Parameters)
@@ -264,7 +266,7 @@ Public Class SqlHelper
                 Throw New ArgumentException(am.gs(1897508672))
             End If
 
-            Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+            Dim TC = GetCHKConnections(Connectionstring)
             If TC IsNot Nothing Then
                 Return ExecuteNonQuery(Query, TC.Item1, TC.Item2, 0)
             Else
@@ -306,7 +308,7 @@ Public Class SqlHelper
         Try
             If Not String.IsNullOrEmpty(Query) AndAlso Not String.IsNullOrEmpty(Connectionstring) Then
 
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                Dim TC = GetCHKConnections(Connectionstring)
                 If TC IsNot Nothing Then
                     Return ExecuteNonQuery(Query, TC.Item1, TC.Item2, Timeout)
                 Else
@@ -332,7 +334,7 @@ Public Class SqlHelper
     Public Shared Function ExecuteNonQuery(cmd As SqlCommand, Connectionstring As String) As Integer
         Try
             If cmd IsNot Nothing Then
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                Dim TC = GetCHKConnections(Connectionstring)
                 If TC IsNot Nothing Then
                     cmd.Connection = TC.Item1
                     cmd.Transaction = TC.Item2
@@ -363,7 +365,7 @@ Public Class SqlHelper
     Public Shared Function ExecuteScalar(Query As String, Connectionstring As String, CommandTimeout As Integer) As Object
         Try
             If Not String.IsNullOrEmpty(Query) AndAlso Not String.IsNullOrEmpty(Connectionstring) Then
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                Dim TC = GetCHKConnections(Connectionstring)
                 If TC IsNot Nothing Then
                     Return ExecuteScalar(Query, TC.Item1, TC.Item2, CommandTimeout)
                 Else
@@ -388,7 +390,7 @@ Public Class SqlHelper
     Public Shared Function ExecuteScalar(cmd As SqlCommand, Connectionstring As String) As Object
         Try
             If cmd IsNot Nothing Then
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                Dim TC = GetCHKConnections(Connectionstring)
                 If TC IsNot Nothing Then
                     cmd.Connection = TC.Item1
                     cmd.Transaction = TC.Item2
@@ -450,7 +452,7 @@ Public Class SqlHelper
     Public Shared Function ExecuteReader(Query As String, Connectionstring As String, CommandTimeout As Integer) As SqlDataReader
         Try
             If Not String.IsNullOrEmpty(Query) AndAlso Not String.IsNullOrEmpty(Connectionstring) Then
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(Connectionstring))
+                Dim TC = GetCHKConnections(Connectionstring)
                 If TC IsNot Nothing Then
                     Return ExecuteReader(Query, TC.Item1, TC.Item2)
                 Else
@@ -533,7 +535,7 @@ Public Class SqlHelper
                 Dim dtResult As New DataTable
                 Dim da As SqlDataAdapter
 
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+                Dim TC = GetCHKConnections(ConnectionString)
                 If TC IsNot Nothing Then
                     da = New SqlDataAdapter(New SqlCommand(SPName, TC.Item1, TC.Item2))
                 Else
@@ -578,7 +580,7 @@ Public Class SqlHelper
                 Dim dtResult As New DataSet
                 Dim da As SqlDataAdapter
 
-                Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+                Dim TC = GetCHKConnections(ConnectionString)
                 If TC IsNot Nothing Then
                     da = New SqlDataAdapter(New SqlCommand(SPName, TC.Item1, TC.Item2))
                 Else
@@ -733,7 +735,7 @@ Public Class SqlHelper
     ''' Table
     ''' </remarks>
     Public Shared Function GetSchemaTable(SelectStatement As String, ConnectionString As String) As DataTable
-        Dim TC = If(CHKConnections Is Nothing, Nothing, GetCHKConnections(ConnectionString))
+        Dim TC = GetCHKConnections(ConnectionString)
         If TC IsNot Nothing Then
             Using cmd As New SqlCommand(SelectStatement, TC.Item1, TC.Item2)
                 Dim Reader = cmd.ExecuteReader
