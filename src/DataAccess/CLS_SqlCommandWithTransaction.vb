@@ -10,7 +10,7 @@ Namespace DataAccess
         Implements IDisposable
         Public Property Connection As SqlConnection
         Public Property Transaction As SqlTransaction
-        Private _disposeErroor As Boolean = False 'Para detectar llamadas redundantes
+        Private _disposedValue As Boolean = False 'Para detectar llamadas redundantes
 
 #Region "Constructor"
         Public Sub New(ConnectionString As String)
@@ -97,7 +97,7 @@ Namespace DataAccess
         ''' committed nor rolled back rolls it back.
         ''' </summary>
         Protected Overridable Sub Dispose(disposing As Boolean)
-            If Not _disposeErroor Then
+            If Not _disposedValue Then
                 If disposing Then
                     If Transaction IsNot Nothing Then
                         Transaction.Dispose()
@@ -112,7 +112,7 @@ Namespace DataAccess
                     Connection.Dispose()
                 End If
             End If
-            _disposeErroor = True
+            _disposedValue = True
         End Sub
 
         '  El código agregado por Visual Basic para implementar el modelo de desechable correctamente.
