@@ -56,18 +56,18 @@ Namespace DataAccess
         ''' <returns></returns>
         ''' <remarks></remarks>
         Public Shared Function ExecutaNoQuery_(ByVal strconn As String, ByVal sql As String) As Integer
-            ' If opening fails, i keeps its default 0, which looks the same as zero affected rows.
-            Dim i As Integer
+            ' If opening fails, rows keeps its default 0, which looks the same as zero affected rows.
+            Dim rows As Integer
             Dim cn As OleDbConnection = New OleDbConnection(strconn)
             Try
                 cn.Open()
-                i = ExecutaNoQuery_(cn, sql)
+                rows = ExecutaNoQuery_(cn, sql)
             Catch ex As Exception
                 MessageBox.Show("ExecutaNoQuery - " & ex.Message)
             Finally
                 cn.Dispose()
             End Try
-            Return i
+            Return rows
         End Function
         ''' <summary>
         ''' The caller must open cn first. This returns -1 on error, but ExecuteNonQuery also
@@ -75,46 +75,46 @@ Namespace DataAccess
         ''' mean failure.
         ''' </summary>
         Public Shared Function ExecutaNoQuery_(ByVal cn As OleDbConnection, ByVal sql As String) As Integer
-            Dim i As Integer
+            Dim rows As Integer
             Dim cmd As OleDbCommand = New OleDbCommand()
             Try
                 cmd.Connection = cn
                 cmd.CommandText = sql
-                i = CType(cmd.ExecuteNonQuery(), Integer)
+                rows = cmd.ExecuteNonQuery()
             Catch ex As Exception
                 MessageBox.Show("ExecutaNoQuery - " & ex.Message)
-                i = -1
+                rows = -1
             End Try
-            Return i
+            Return rows
         End Function
 #End Region
 
 #Region "ExecutaScalar"
         Public Shared Function ExecutaScalar_(ByVal strconn As String, ByVal sql As String) As Object
-            Dim obj As Object = Nothing
+            Dim value As Object = Nothing
             Dim cn As OleDbConnection = New OleDbConnection(strconn)
             Try
                 cn.Open()
-                obj = ExecutaScalar_(cn, sql)
+                value = ExecutaScalar_(cn, sql)
             Catch ex As Exception
                 MessageBox.Show("ExecutaScalar - " & ex.Message)
             Finally
                 cn.Dispose()
             End Try
-            Return obj
+            Return value
         End Function
         ''' <summary>
         ''' The caller must open cn first. This returns Nothing both on error and when the query
         ''' yields no rows, while a NULL first cell returns DBNull.
         ''' </summary>
         Public Shared Function ExecutaScalar_(ByVal cn As OleDbConnection, ByVal sql As String) As Object
-            Dim obj As Object = Nothing
+            Dim value As Object = Nothing
             Try
-                obj = New OleDbCommand(sql, cn).ExecuteScalar()
+                value = New OleDbCommand(sql, cn).ExecuteScalar()
             Catch ex As Exception
                 MessageBox.Show("ExecutaScalar - " & ex.Message)
             End Try
-            Return obj
+            Return value
         End Function
 #End Region
     End Class
