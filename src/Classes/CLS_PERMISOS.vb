@@ -24,7 +24,7 @@ Namespace Classes
         Private _SISTEMA As String
         ''' <summary>
         ''' Set only by the GetPermissions, GetMenuOptionPermissions and
-        ''' GetMenuOptionGroupPermissions loaders. Copy and ado leave it at 0.
+        ''' GetMenuOptionGroupPermissions loaders. Copy and LoadFromQuery leave it at 0.
         ''' </summary>
         Private _IDSIST As Integer
 
@@ -251,9 +251,7 @@ Namespace Classes
 
         Public Shared Function GetPermitById_(ByVal PermitId As Integer, ByVal nIDSIST As Integer) As DataTable
             Try
-                Dim sql As String
-                sql = "SELECT * FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND modulo=" + CStr(PermitId)
-                GetPermitById_ = SqlHelper.ExecuteDatatable(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
+                GetPermitById_ = SqlHelper.ExecuteDatatable("SELECT * FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND modulo=" + CStr(PermitId), [GLOBAL].CONFIG.CONN_STRING_PASS)
             Catch ex As Exception
                 MessageBox.Show("Error al cargar todos los permisos " + ex.Message)
             End Try
@@ -269,32 +267,32 @@ Namespace Classes
 
         Public Shared Function GetAllPerms_(ByVal nIDSIST As Integer, ByVal nIDUSER As Integer, PositionId As Integer, GroupId As Integer) As CLS_PERMISOS
             Dim p As New CLS_PERMISOS
-            ' ado only ever sets flags to True, so the result is the union of user, position and
+            ' LoadFromQuery only ever sets flags to True, so the result is the union of user, position and
             ' group grants, whatever order the queries run in.
-            ado("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND  idUser=" + nIDUSER.ToString, nIDSIST, p)
-            ado("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND NID_PUES=" + CStr(PositionId), nIDSIST, p)
+            LoadFromQuery("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND  idUser=" + nIDUSER.ToString, nIDSIST, p)
+            LoadFromQuery("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND NID_PUES=" + CStr(PositionId), nIDSIST, p)
             ' When this returns Nothing, only the user and position grants are merged.
             Dim groups As List(Of Integer) = CLS_GROUP.GroupsIdsByUserId(nIDUSER)
             If groups IsNot Nothing Then
                 For Each id_grupo As Integer In groups
-                    ado("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND ID_GRUPO=" + CStr(id_grupo), nIDSIST, p)
+                    LoadFromQuery("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND ID_GRUPO=" + CStr(id_grupo), nIDSIST, p)
                 Next
             End If
             Return p
         End Function
 
         Public Shared Function GetPermisosByUserAndSystem_(ByVal nIDSIST As Integer, ByVal nIDUSER As Integer) As CLS_PERMISOS
-            Return ado("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND  idUser=" + nIDUSER.ToString, nIDSIST)
+            Return LoadFromQuery("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND  idUser=" + nIDUSER.ToString, nIDSIST)
         End Function
 
         Public Shared Function GetPermisosByPuestoAndSystem_(ByVal nIDSIST As Integer, ByVal nID_PUES As Integer) As CLS_PERMISOS
-            Return ado("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND NID_PUES=" + nID_PUES.ToString, nIDSIST)
+            Return LoadFromQuery("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND NID_PUES=" + nID_PUES.ToString, nIDSIST)
         End Function
         Public Shared Function GetPermByGroupAndSystem_(ByVal nIDSIST As Integer, GroupId As Integer) As CLS_PERMISOS
-            Return ado("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND ID_GRUPO=" + GroupId.ToString, nIDSIST)
+            Return LoadFromQuery("SELECT *  FROM qprov_permisos WHERE ID_PERMISO=" + nIDSIST.ToString + " AND ID_GRUPO=" + GroupId.ToString, nIDSIST)
         End Function
 
-        Private Shared Function ado(ByVal Sql As String, ByVal SyId As Integer) As CLS_PERMISOS
+        Private Shared Function LoadFromQuery(ByVal Sql As String, ByVal SyId As Integer) As CLS_PERMISOS
             Dim dt As DataTable = SqlHelper.ExecuteDatatable(Sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
             Dim p As New CLS_PERMISOS
             ' Option Strict Off lets the Integer id be stored in the String property as its
@@ -310,7 +308,7 @@ Namespace Classes
             Return p
         End Function
 
-        Private Shared Sub ado(ByVal Sql As String, ByVal SyId As Integer, ByRef p As CLS_PERMISOS)
+        Private Shared Sub LoadFromQuery(ByVal Sql As String, ByVal SyId As Integer, ByRef p As CLS_PERMISOS)
             ' Every exception is swallowed. A failed query leaves p's flags unchanged, and a bad
             ' MODULO row stops the loop with the earlier rows already applied.
             Try
@@ -360,23 +358,23 @@ Namespace Classes
         ''' <param name="PassConnectionString">Cadenda de conexion</param>
         ''' <returns>Objeto de permisos</returns>
         Public Shared Function GetGlobalPermissions(ByVal UserLogin As String, ByVal SystemCode As String, ByVal OptionKey As String, ByVal PassConnectionString As String) As CLS_PERMISOS
-            Dim sOperation As CLS_PERMISOS
+            Dim oResult As CLS_PERMISOS
 
             ' Per-menu-option permissions apply only when a key is given and the user has a
             ' qprov_permisos row for that option with tipoPermiso = 1. Otherwise the system-wide
             ' permissions are used.
             If Not String.IsNullOrWhiteSpace(OptionKey) AndAlso UseMenuOptionPermissions(UserLogin, OptionKey, PassConnectionString) Then
-                sOperation = GetMenuOptionPermissions(UserLogin, SystemCode, OptionKey, PassConnectionString)
+                oResult = GetMenuOptionPermissions(UserLogin, SystemCode, OptionKey, PassConnectionString)
             Else
-                sOperation = GetPermissions(UserLogin, SystemCode, PassConnectionString)
+                oResult = GetPermissions(UserLogin, SystemCode, PassConnectionString)
             End If
 
             ' Callers never receive Nothing. At worst they get an object with every flag False.
-            If sOperation Is Nothing Then
-                sOperation = New CLS_PERMISOS
+            If oResult Is Nothing Then
+                oResult = New CLS_PERMISOS
             End If
 
-            Return sOperation
+            Return oResult
         End Function
 
         ''' <summary>
@@ -403,15 +401,15 @@ Namespace Classes
         ''' <param name="SystemCode">Codigo del sistema a recuperar</param>
         ''' <param name="PassConnectionString">Cadena de conexión</param>
         Public Shared Function GetPermissions(ByVal UserLogin As String, ByVal SystemCode As String, ByVal PassConnectionString As String) As CLS_PERMISOS
-            Dim sOperation As New CLS_PERMISOS
-            sOperation._IDSIST = CLS_SISTEMA.GetSistemaId(SystemCode, PassConnectionString)
+            Dim oResult As New CLS_PERMISOS
+            oResult._IDSIST = CLS_SISTEMA.GetSistemaId(SystemCode, PassConnectionString)
 
             ' A system id of 0 or less means the code was not found. The result then keeps every
             ' flag False and Sistema unset.
-            If sOperation._IDSIST > 0 Then
+            If oResult._IDSIST > 0 Then
                 ' Storing the numeric id as text lets the Save methods use CInt(Sistema) on this
                 ' object later.
-                sOperation._SISTEMA = sOperation._IDSIST
+                oResult._SISTEMA = oResult._IDSIST
 
                 Dim oPermissions As DataTable = GetPermissionsTable(UserLogin, SystemCode, PassConnectionString)
 
@@ -420,12 +418,12 @@ Namespace Classes
                         ' Each row sets its flag explicitly from ASIGNADO, where 0 becomes False
                         ' and 1 becomes True. A module without a permission row comes back with
                         ' MODULO NULL; it is skipped, so its flag stays False.
-                        If Not IsDBNull(row("MODULO")) Then sOperation(row("MODULO")) = row("ASIGNADO")
+                        If Not IsDBNull(row("MODULO")) Then oResult(row("MODULO")) = row("ASIGNADO")
                     Next
                 End If
             End If
 
-            Return sOperation
+            Return oResult
         End Function
 
         Public Shared Function GetPermissionsTable(ByVal SystemCode As String) As DataTable
@@ -487,22 +485,22 @@ Namespace Classes
         ''' <param name="OptionKey">Clave de la opcion</param>
         ''' <param name="PassConnectionString">Cadena de conexión</param>
         Public Shared Function GetMenuOptionPermissions(ByVal UserLogin As String, ByVal SystemCode As String, ByVal OptionKey As String, PassConnectionString As String) As CLS_PERMISOS
-            Dim sOperation As New CLS_PERMISOS
-            sOperation._IDSIST = CLS_SISTEMA.GetSistemaId(SystemCode, PassConnectionString)
+            Dim oResult As New CLS_PERMISOS
+            oResult._IDSIST = CLS_SISTEMA.GetSistemaId(SystemCode, PassConnectionString)
 
-            If sOperation._IDSIST > 0 Then
-                sOperation._SISTEMA = sOperation._IDSIST
+            If oResult._IDSIST > 0 Then
+                oResult._SISTEMA = oResult._IDSIST
 
                 Dim oPermissions As DataTable = GetMenuOptionPermissionsTable(UserLogin, SystemCode, OptionKey, PassConnectionString)
 
                 If oPermissions IsNot Nothing Then
                     For Each row As DataRow In oPermissions.Rows
-                        sOperation(row("MODULO")) = row("ASIGNADO")
+                        oResult(row("MODULO")) = row("ASIGNADO")
                     Next
                 End If
             End If
 
-            Return sOperation
+            Return oResult
         End Function
 
         Public Shared Function GetMenuOptionPermissionsTable(ByVal SystemCode As String, ByVal OptionKey As String)
@@ -564,14 +562,14 @@ Namespace Classes
         ''' <param name="GroupCode">Codigo del grupo</param>
         Public Shared Function GetMenuOptionGroupPermissions(ByVal GroupCode As String, ByVal SystemCode As String, ByVal PassConnectionString As String) As CLS_PERMISOS
             Try
-                Dim sOperation As New CLS_PERMISOS
-                sOperation._IDSIST = CLS_SISTEMA.GetSistemaId(SystemCode, PassConnectionString)
+                Dim oResult As New CLS_PERMISOS
+                oResult._IDSIST = CLS_SISTEMA.GetSistemaId(SystemCode, PassConnectionString)
 
                 ' An unknown system code returns an object with every flag False instead of
                 ' throwing.
-                If sOperation._IDSIST > 0 Then
+                If oResult._IDSIST > 0 Then
                     Dim sSql As New StringBuilder
-                    sOperation._SISTEMA = sOperation._IDSIST
+                    oResult._SISTEMA = oResult._IDSIST
                     sSql.AppendFormat("SELECT * FROM qprov_opcion_menu_permiso WHERE grupo = '{0}' AND sistema = '{1}'", SqlText(GroupCode), SqlText(SystemCode))
 
                     Dim oPermissions As DataTable = SqlHelper.ExecuteDatatable(sSql.ToString, PassConnectionString)
@@ -581,12 +579,12 @@ Namespace Classes
                         For Each row As DataRow In oPermissions.Rows
                             ' Flags are read from the noPerm column and only ever set to True. A
                             ' noPerm outside 0 to 100 throws, and is rewrapped below.
-                            sOperation(row("noPerm")) = True
+                            oResult(row("noPerm")) = True
                         Next
                     End If
                 End If
 
-                Return sOperation
+                Return oResult
             Catch ex As Exception
                 Throw New Exception(String.Format("Error al recuperar los permisos del grupo: {0}", ex.Message))
             End Try
