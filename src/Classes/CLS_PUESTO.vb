@@ -78,7 +78,7 @@ Namespace Classes
         End Function
 
         Public Overridable Function Delete() As Integer
-            Dim sFilasAfectadas As Integer
+            Dim nFilasAfectadas As Integer
             Dim sSql As New StringBuilder
             Try
                 sSql.AppendLine(StringTable.GetString(1897493998))
@@ -91,14 +91,14 @@ Namespace Classes
                 Else
                     sSql = New StringBuilder
                     sSql.AppendLine(String.Format(StringTable.GetString(1897493756), ID))
-                    sFilasAfectadas = SqlHelper.ExecuteScalar(sSql.ToString(), CONFIG.CONN_STRING_PASS)
+                    nFilasAfectadas = SqlHelper.ExecuteScalar(sSql.ToString(), CONFIG.CONN_STRING_PASS)
                 End If
 
             Catch ex As Exception
                 MessageBox.Show(StringTable.GetString(1897494329) & ex.Message)
             End Try
 
-            Return sFilasAfectadas
+            Return nFilasAfectadas
         End Function
 
         Public Shared Function GetAllPuestos_() As DataTable
@@ -163,27 +163,27 @@ Namespace Classes
             Dim oPuesto As CLS_PUESTO = Nothing
             Try
                 Dim sqlT As DataTable = SqlHelper.ExecuteDatatable(Sql, CONFIG.CONN_STRING_PASS)
-                Dim obj As New CLS_PUESTO
+                Dim oNuevo As New CLS_PUESTO
                 If sqlT IsNot Nothing Then
                     If (sqlT.Rows.Count > 0) Then
                         With sqlT.Rows(0)
-                            obj.ID = .Item(StringTable.GetString(1897472442))
-                            obj.Clave = .Item(StringTable.GetString(1897494146))
-                            obj.Descripcion = .Item(StringTable.GetString(1897494195))
-                            obj.m_NIVEL = IIf(IsDBNull(.Item(StringTable.GetString(1897475390))), 99, .Item(StringTable.GetString(1897475390)))
-                            obj.m_DIAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472460))), 1, .Item(StringTable.GetString(1897472460)))
-                            obj.m_DIAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897475418))), 31, .Item(StringTable.GetString(1897475418)))
-                            obj.m_HORAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472507)))
-                            obj.m_HORAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472022)))
-                            obj.m_DIAS = IIf(IsDBNull(.Item(StringTable.GetString(1897475435))), StringTable.GetString(1897472004), .Item(StringTable.GetString(1897475435)))
-                            obj.m_LUNES = IIf(Trim(Mid(obj.m_DIAS, 1, 1)) = String.Empty, False, True)
-                            obj.m_MARTES = IIf(Trim(Mid(obj.m_DIAS, 2, 1)) = String.Empty, False, True)
-                            obj.m_MIERCOLES = IIf(Trim(Mid(obj.m_DIAS, 3, 1)) = String.Empty, False, True)
-                            obj.m_JUEVES = IIf(Trim(Mid(obj.m_DIAS, 4, 1)) = String.Empty, False, True)
-                            obj.m_VIERNES = IIf(Trim(Mid(obj.m_DIAS, 5, 1)) = String.Empty, False, True)
-                            obj.m_SABADO = IIf(Trim(Mid(obj.m_DIAS, 6, 1)) = String.Empty, False, True)
-                            obj.m_DOMINGO = IIf(Trim(Mid(obj.m_DIAS, 7, 1)) = String.Empty, False, True)
-                            oPuesto = obj
+                            oNuevo.ID = .Item(StringTable.GetString(1897472442))
+                            oNuevo.Clave = .Item(StringTable.GetString(1897494146))
+                            oNuevo.Descripcion = .Item(StringTable.GetString(1897494195))
+                            oNuevo.m_NIVEL = IIf(IsDBNull(.Item(StringTable.GetString(1897475390))), 99, .Item(StringTable.GetString(1897475390)))
+                            oNuevo.m_DIAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472460))), 1, .Item(StringTable.GetString(1897472460)))
+                            oNuevo.m_DIAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897475418))), 31, .Item(StringTable.GetString(1897475418)))
+                            oNuevo.m_HORAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472507)))
+                            oNuevo.m_HORAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472022)))
+                            oNuevo.m_DIAS = IIf(IsDBNull(.Item(StringTable.GetString(1897475435))), StringTable.GetString(1897472004), .Item(StringTable.GetString(1897475435)))
+                            oNuevo.m_LUNES = IIf(Trim(Mid(oNuevo.m_DIAS, 1, 1)) = String.Empty, False, True)
+                            oNuevo.m_MARTES = IIf(Trim(Mid(oNuevo.m_DIAS, 2, 1)) = String.Empty, False, True)
+                            oNuevo.m_MIERCOLES = IIf(Trim(Mid(oNuevo.m_DIAS, 3, 1)) = String.Empty, False, True)
+                            oNuevo.m_JUEVES = IIf(Trim(Mid(oNuevo.m_DIAS, 4, 1)) = String.Empty, False, True)
+                            oNuevo.m_VIERNES = IIf(Trim(Mid(oNuevo.m_DIAS, 5, 1)) = String.Empty, False, True)
+                            oNuevo.m_SABADO = IIf(Trim(Mid(oNuevo.m_DIAS, 6, 1)) = String.Empty, False, True)
+                            oNuevo.m_DOMINGO = IIf(Trim(Mid(oNuevo.m_DIAS, 7, 1)) = String.Empty, False, True)
+                            oPuesto = oNuevo
                         End With
                     Else
                         oPuesto = Nothing
@@ -200,27 +200,27 @@ Namespace Classes
             Dim oPuesto As CLS_PUESTO = Nothing
             Try
                 Dim sqlT As DataTable = SqlHelper.ExecuteDatatable(Sql, CONFIG_CORP.DbMinetraConnectionString)
-                Dim obj As New CLS_PUESTO
+                Dim oNuevo As New CLS_PUESTO
                 If sqlT IsNot Nothing Then
                     If (sqlT.Rows.Count > 0) Then
                         With sqlT.Rows(0)
-                            obj.ID = .Item(StringTable.GetString(1897472050))
-                            obj.Clave = .Item(StringTable.GetString(1897494146))
-                            obj.Descripcion = .Item(StringTable.GetString(1897494195))
-                            obj.m_NIVEL = IIf(IsDBNull(.Item(StringTable.GetString(1897475390))), 99, .Item(StringTable.GetString(1897475390)))
-                            obj.m_DIAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472460))), 1, .Item(StringTable.GetString(1897472460)))
-                            obj.m_DIAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897475418))), 31, .Item(StringTable.GetString(1897475418)))
-                            obj.m_HORAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472507)))
-                            obj.m_HORAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472022)))
-                            obj.m_DIAS = IIf(IsDBNull(.Item(StringTable.GetString(1897475435))), StringTable.GetString(1897472004), .Item(StringTable.GetString(1897475435)))
-                            obj.m_LUNES = IIf(Trim(Mid(obj.m_DIAS, 1, 1)) = String.Empty, False, True)
-                            obj.m_MARTES = IIf(Trim(Mid(obj.m_DIAS, 2, 1)) = String.Empty, False, True)
-                            obj.m_MIERCOLES = IIf(Trim(Mid(obj.m_DIAS, 3, 1)) = String.Empty, False, True)
-                            obj.m_JUEVES = IIf(Trim(Mid(obj.m_DIAS, 4, 1)) = String.Empty, False, True)
-                            obj.m_VIERNES = IIf(Trim(Mid(obj.m_DIAS, 5, 1)) = String.Empty, False, True)
-                            obj.m_SABADO = IIf(Trim(Mid(obj.m_DIAS, 6, 1)) = String.Empty, False, True)
-                            obj.m_DOMINGO = IIf(Trim(Mid(obj.m_DIAS, 7, 1)) = String.Empty, False, True)
-                            oPuesto = obj
+                            oNuevo.ID = .Item(StringTable.GetString(1897472050))
+                            oNuevo.Clave = .Item(StringTable.GetString(1897494146))
+                            oNuevo.Descripcion = .Item(StringTable.GetString(1897494195))
+                            oNuevo.m_NIVEL = IIf(IsDBNull(.Item(StringTable.GetString(1897475390))), 99, .Item(StringTable.GetString(1897475390)))
+                            oNuevo.m_DIAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472460))), 1, .Item(StringTable.GetString(1897472460)))
+                            oNuevo.m_DIAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897475418))), 31, .Item(StringTable.GetString(1897475418)))
+                            oNuevo.m_HORAINI = IIf(IsDBNull(.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472507)))
+                            oNuevo.m_HORAFIN = IIf(IsDBNull(.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), .Item(StringTable.GetString(1897472022)))
+                            oNuevo.m_DIAS = IIf(IsDBNull(.Item(StringTable.GetString(1897475435))), StringTable.GetString(1897472004), .Item(StringTable.GetString(1897475435)))
+                            oNuevo.m_LUNES = IIf(Trim(Mid(oNuevo.m_DIAS, 1, 1)) = String.Empty, False, True)
+                            oNuevo.m_MARTES = IIf(Trim(Mid(oNuevo.m_DIAS, 2, 1)) = String.Empty, False, True)
+                            oNuevo.m_MIERCOLES = IIf(Trim(Mid(oNuevo.m_DIAS, 3, 1)) = String.Empty, False, True)
+                            oNuevo.m_JUEVES = IIf(Trim(Mid(oNuevo.m_DIAS, 4, 1)) = String.Empty, False, True)
+                            oNuevo.m_VIERNES = IIf(Trim(Mid(oNuevo.m_DIAS, 5, 1)) = String.Empty, False, True)
+                            oNuevo.m_SABADO = IIf(Trim(Mid(oNuevo.m_DIAS, 6, 1)) = String.Empty, False, True)
+                            oNuevo.m_DOMINGO = IIf(Trim(Mid(oNuevo.m_DIAS, 7, 1)) = String.Empty, False, True)
+                            oPuesto = oNuevo
                         End With
                     Else
                         oPuesto = Nothing
@@ -235,32 +235,32 @@ Namespace Classes
         Public Shared Function GetEntityObject(row As DataRow) As CLS_PUESTO
             Dim oPuesto As CLS_PUESTO = Nothing
             Try
-                Dim obj As New CLS_PUESTO
+                Dim oNuevo As New CLS_PUESTO
                 If row IsNot Nothing Then
-                    obj.ID = row.Item(StringTable.GetString(1897472442))
-                    obj.Clave = row.Item(StringTable.GetString(1897494146))
-                    obj.Descripcion = row.Item(StringTable.GetString(1897494195))
-                    obj.m_NIVEL = IIf(IsDBNull(row.Item(StringTable.GetString(1897475390))), 99, row.Item(StringTable.GetString(1897475390)))
-                    obj.m_DIAINI = IIf(IsDBNull(row.Item(StringTable.GetString(1897472460))), 1, row.Item(StringTable.GetString(1897472460)))
-                    obj.m_DIAFIN = IIf(IsDBNull(row.Item(StringTable.GetString(1897475418))), 31, row.Item(StringTable.GetString(1897475418)))
+                    oNuevo.ID = row.Item(StringTable.GetString(1897472442))
+                    oNuevo.Clave = row.Item(StringTable.GetString(1897494146))
+                    oNuevo.Descripcion = row.Item(StringTable.GetString(1897494195))
+                    oNuevo.m_NIVEL = IIf(IsDBNull(row.Item(StringTable.GetString(1897475390))), 99, row.Item(StringTable.GetString(1897475390)))
+                    oNuevo.m_DIAINI = IIf(IsDBNull(row.Item(StringTable.GetString(1897472460))), 1, row.Item(StringTable.GetString(1897472460)))
+                    oNuevo.m_DIAFIN = IIf(IsDBNull(row.Item(StringTable.GetString(1897475418))), 31, row.Item(StringTable.GetString(1897475418)))
                     If row.Item(StringTable.GetString(1897472507)).ToString().Contains(StringTable.GetString(1897494222)) And row.Item(StringTable.GetString(1897472022)).ToString().Contains(StringTable.GetString(1897494267)) Then
                         Dim HoraINI As String = row.Item(StringTable.GetString(1897472507)).ToString().Replace(StringTable.GetString(1897494222), StringTable.GetString(1897494245))
                         Dim HoraFIN As String = row.Item(StringTable.GetString(1897472022)).ToString().Replace(StringTable.GetString(1897494252), StringTable.GetString(1897490713))
-                        obj.m_HORAINI = IIf(IsDBNull(row.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), HoraINI)
-                        obj.m_HORAFIN = IIf(IsDBNull(row.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), HoraFIN)
+                        oNuevo.m_HORAINI = IIf(IsDBNull(row.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), HoraINI)
+                        oNuevo.m_HORAFIN = IIf(IsDBNull(row.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), HoraFIN)
                     Else
-                        obj.m_HORAINI = IIf(IsDBNull(row.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), row.Item(StringTable.GetString(1897472507)))
-                        obj.m_HORAFIN = IIf(IsDBNull(row.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), row.Item(StringTable.GetString(1897472022)))
+                        oNuevo.m_HORAINI = IIf(IsDBNull(row.Item(StringTable.GetString(1897472507))), StringTable.GetString(1897472489), row.Item(StringTable.GetString(1897472507)))
+                        oNuevo.m_HORAFIN = IIf(IsDBNull(row.Item(StringTable.GetString(1897472022))), StringTable.GetString(1897472489), row.Item(StringTable.GetString(1897472022)))
                     End If
-                    obj.m_DIAS = IIf(IsDBNull(row.Item(StringTable.GetString(1897475435))), StringTable.GetString(1897472004), row.Item(StringTable.GetString(1897475435)))
-                    obj.m_LUNES = IIf(Trim(Mid(obj.m_DIAS, 1, 1)) = String.Empty, False, True)
-                    obj.m_MARTES = IIf(Trim(Mid(obj.m_DIAS, 2, 1)) = String.Empty, False, True)
-                    obj.m_MIERCOLES = IIf(Trim(Mid(obj.m_DIAS, 3, 1)) = String.Empty, False, True)
-                    obj.m_JUEVES = IIf(Trim(Mid(obj.m_DIAS, 4, 1)) = String.Empty, False, True)
-                    obj.m_VIERNES = IIf(Trim(Mid(obj.m_DIAS, 5, 1)) = String.Empty, False, True)
-                    obj.m_SABADO = IIf(Trim(Mid(obj.m_DIAS, 6, 1)) = String.Empty, False, True)
-                    obj.m_DOMINGO = IIf(Trim(Mid(obj.m_DIAS, 7, 1)) = String.Empty, False, True)
-                    oPuesto = obj
+                    oNuevo.m_DIAS = IIf(IsDBNull(row.Item(StringTable.GetString(1897475435))), StringTable.GetString(1897472004), row.Item(StringTable.GetString(1897475435)))
+                    oNuevo.m_LUNES = IIf(Trim(Mid(oNuevo.m_DIAS, 1, 1)) = String.Empty, False, True)
+                    oNuevo.m_MARTES = IIf(Trim(Mid(oNuevo.m_DIAS, 2, 1)) = String.Empty, False, True)
+                    oNuevo.m_MIERCOLES = IIf(Trim(Mid(oNuevo.m_DIAS, 3, 1)) = String.Empty, False, True)
+                    oNuevo.m_JUEVES = IIf(Trim(Mid(oNuevo.m_DIAS, 4, 1)) = String.Empty, False, True)
+                    oNuevo.m_VIERNES = IIf(Trim(Mid(oNuevo.m_DIAS, 5, 1)) = String.Empty, False, True)
+                    oNuevo.m_SABADO = IIf(Trim(Mid(oNuevo.m_DIAS, 6, 1)) = String.Empty, False, True)
+                    oNuevo.m_DOMINGO = IIf(Trim(Mid(oNuevo.m_DIAS, 7, 1)) = String.Empty, False, True)
+                    oPuesto = oNuevo
                 Else
                     oPuesto = Nothing
                 End If
