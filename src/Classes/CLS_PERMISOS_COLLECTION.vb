@@ -5,20 +5,20 @@ Namespace Classes
 Public Class CLS_PERMISOS_COLLECTION
     Implements System.Collections.ICollection
 
-    Private adp As New ArrayList()
+    Private items As New ArrayList()
 
     Default Public Property Item(ByVal index As Integer) As CLS_PERMISOS
         Get
-            Return CType(adp.Item(index), CLS_PERMISOS)
+            Return CType(items.Item(index), CLS_PERMISOS)
         End Get
         Set(ByVal Value As CLS_PERMISOS)
-            adp.Item(index) = Value
+            items.Item(index) = Value
         End Set
     End Property
 
     Public ReadOnly Property Count() As Integer Implements System.Collections.ICollection.Count
         Get
-            Return adp.Count()
+            Return items.Count()
         End Get
     End Property
 
@@ -39,24 +39,24 @@ Public Class CLS_PERMISOS_COLLECTION
     End Property
 
     Public Sub Add(ByVal mPERMISOS As CLS_PERMISOS)
-        adp.Add(mPERMISOS)
+        items.Add(mPERMISOS)
     End Sub
 
     Public Sub Remove(ByVal mPERMISOS As CLS_PERMISOS)
         ' Removes only the first equal entry and does nothing when it is absent.
-        adp.Remove(mPERMISOS)
+        items.Remove(mPERMISOS)
     End Sub
 
     Public Sub RemoveAt(ByVal index As Integer)
-        adp.RemoveAt(index)
+        items.RemoveAt(index)
     End Sub
 
     Public Sub Clear()
-        adp.Clear()
+        items.Clear()
     End Sub
 
     Public Function IndexOf(ByVal mPERMISOS As CLS_PERMISOS) As Integer
-        Return adp.IndexOf(mPERMISOS)
+        Return items.IndexOf(mPERMISOS)
     End Function
 
     ''' <summary>
@@ -65,7 +65,7 @@ Public Class CLS_PERMISOS_COLLECTION
     Public Sub CopyTo(ByVal array As System.Array, ByVal index As Integer) Implements System.Collections.ICollection.CopyTo
 
         Dim o As Object
-        For Each o In adp
+        For Each o In items
             array.SetValue(o, index)
             index += 1
         Next o
@@ -73,7 +73,7 @@ Public Class CLS_PERMISOS_COLLECTION
     End Sub
 
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-        Return adp.GetEnumerator()
+        Return items.GetEnumerator()
     End Function
 
     ''' <summary>
@@ -85,8 +85,8 @@ Public Class CLS_PERMISOS_COLLECTION
         Try
             Dim idx As Integer = -1
             Dim i As Integer
-            For i = 0 To adp.Count - 1
-                If CType(adp.Item(i), CLS_PERMISOS).Sistema = nID Then
+            For i = 0 To items.Count - 1
+                If CType(items.Item(i), CLS_PERMISOS).Sistema = nID Then
                     idx = i
                     Exit For
                 End If
@@ -110,8 +110,7 @@ Public Class CLS_PERMISOS_COLLECTION
             Dim dtSystem As DataTable = (CLS_SISTEMA.GetAllSistemas_)
             If Not dtSystem Is Nothing Then
                 For Each dr As DataRow In dtSystem.Rows
-                    Dim mpermiso = CLS_PERMISOS.GetPermisosByPuestoAndSystem_(dr(am.gs(1897472442)), nIdPuesto)
-                    permisosCollection.Add(mpermiso)
+                    permisosCollection.Add(CLS_PERMISOS.GetPermisosByPuestoAndSystem_(dr(am.gs(1897472442)), nIdPuesto))
                 Next
             End If
             col = permisosCollection
@@ -130,8 +129,7 @@ Public Class CLS_PERMISOS_COLLECTION
             Dim permisosCollection As New CLS_PERMISOS_COLLECTION
             If Not dtSystem Is Nothing Then
                 For Each dr As DataRow In dtSystem.Rows
-                    Dim mpermiso = CLS_PERMISOS.GetPermisosByUserAndSystem_(dr(am.gs(1897472442)), nIdUser)
-                    permisosCollection.Add(mpermiso)
+                    permisosCollection.Add(CLS_PERMISOS.GetPermisosByUserAndSystem_(dr(am.gs(1897472442)), nIdUser))
                 Next
             End If
             col = permisosCollection
