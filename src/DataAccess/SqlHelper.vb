@@ -1218,10 +1218,8 @@ Public Class SqlHelper
 
     Public Shared Function CreateDatabase(Server As String, UserName As String, Password As String, Database As String) As Boolean
         Try
-            Dim Query As String
             Dim cn As String = BuildSQLConnectionString(Server, UserName, Password, am.gs(1897519708))
-            Query = String.Format(am.gs(1897519691), Database)
-            ExecuteNonQuery(Query, cn)
+            ExecuteNonQuery(String.Format(am.gs(1897519691), Database), cn)
             Return True
         Catch ex As Exception
             Dim Msg As String = String.Format(am.gs(1897519717), ex.Message)
@@ -1352,8 +1350,7 @@ TableName & am.gs(1897520324) & ColumnName & am.gs(1897520238) & ColumnName & am
         Dim dt As DataTable = ExecuteDatatable(am.gs(1897520692), MasterConnectionString)
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             Dim sPath = dt.Rows(0)(am.gs(1897520740)).ToString.Trim
-            Dim fi As New FileInfo(sPath)
-            Result = fi.DirectoryName
+            Result = New FileInfo(sPath).DirectoryName
         End If
 
         Return Result
@@ -1442,8 +1439,7 @@ TableName & am.gs(1897520324) & ColumnName & am.gs(1897520238) & ColumnName & am
             If IsValidHostOrIP(Server) Then
                 Dim HostValue() = Server.Split(Chr(92))
                 Using objping As New System.Net.NetworkInformation.Ping()
-                    Dim intTimeout As Integer = Timeout * 1000
-                    Dim objPingReply As System.Net.NetworkInformation.PingReply = objping.Send(HostValue(0), intTimeout)
+                    Dim objPingReply As System.Net.NetworkInformation.PingReply = objping.Send(HostValue(0), Timeout * 1000)
 
                     If objPingReply Is Nothing Then
                         Throw New Exception(am.gs(1897517073))
