@@ -514,17 +514,17 @@ Partial Friend Class Session
                 params.Add(p)
             Next
         End If
-        Dim inner2 As New Scope With {.InProc = True, .ProcName = name, .Depth = scope.Depth + 1}
-        If inner2.Depth > 32 Then Throw New SqlErr(217, "Maximum stored procedure, function, trigger, or view nesting level exceeded (limit 32).")
+        Dim callScope As New Scope With {.InProc = True, .ProcName = name, .Depth = scope.Depth + 1}
+        If callScope.Depth > 32 Then Throw New SqlErr(217, "Maximum stored procedure, function, trigger, or view nesting level exceeded (limit 32).")
         If name.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) Then
-            ExecuteSql(params, inner2)
+            ExecuteSql(params, callScope)
         Else
-            CallProcedure(name, params, inner2)
+            CallProcedure(name, params, callScope)
         End If
         For Each kv In outTargets
             Assign(kv.Value, kv.Key.Value)
         Next
-        If statusVar IsNot Nothing Then Assign(statusVar, inner2.ReturnStatus)
+        If statusVar IsNot Nothing Then Assign(statusVar, callScope.ReturnStatus)
     End Sub
 
     ''' <summary>sp_executesql @stmt, @params, values...: the statement runs with the values bound.</summary>
