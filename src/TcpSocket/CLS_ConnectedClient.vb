@@ -51,7 +51,7 @@ Namespace TcpSocket
             Try
                 ' Same size as StateObject.BufferSize. If BeginReceive fails, the socket is
                 ' closed, but OnDisconnected is not raised because no handler can be attached yet.
-                ClientSocket.BeginReceive(State.buffer, 0, 1024, SocketFlags.None, AddressOf ReceiveCallback, State)
+                ClientSocket.BeginReceive(State.buffer, 0, StateObject.BufferSize, SocketFlags.None, AddressOf ReceiveCallback, State)
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
                 Close()
