@@ -104,8 +104,7 @@ Public Class SocketClient
         If request Is Nothing Then
             Throw New Exception("Debe especificar la solicitud a enviar")
         End If
-        Dim json As String = request.GetJsonString
-        Me.m_Client.Send(json)
+        Me.m_Client.Send(request.GetJsonString)
     End Sub
 
     ''' <summary>
@@ -158,8 +157,7 @@ Public Class SocketClient
         If response Is Nothing Then
             Throw New Exception("Debe especificar la solicitud a enviar")
         End If
-        Dim json As String = response.GetJsonString
-        Me.m_Client.Send(json)
+        Me.m_Client.Send(response.GetJsonString)
     End Sub
 #End Region
 
@@ -208,8 +206,7 @@ Public Class SocketClient
             If e.IsConnected Then
                 Me.RaiseStatusChange(LORVAVEX.EVRERA.EntityObjects.TcpSocket.ConnectionStatus.eStatus.CONNECTED)
                 ' Once connected, the client identifies itself by sending its ClientInfo as JSON.
-                Dim StrInstanceInformation As String = Me.ClientInformation.GetJsonString
-                Me.m_Client.Send(StrInstanceInformation)
+                Me.m_Client.Send(Me.ClientInformation.GetJsonString)
             Else
                 Me.RaiseStatusChange(LORVAVEX.EVRERA.EntityObjects.TcpSocket.ConnectionStatus.eStatus.CONNECTION_ERROR)
             End If

@@ -160,9 +160,7 @@ Public Class SocketServer
             Throw New Exception("Sending an unspecified request.")
         End If
 
-        Dim data As String = request.GetJsonString()
-
-        client.Send(data)
+        client.Send(request.GetJsonString())
     End Sub
 
     ''' <summary>
@@ -195,9 +193,7 @@ Public Class SocketServer
 
                     SendRequest(client, request)
 
-                    Dim waitfostoredrequestresponse = WaitForStoredRequestResponse(storedrequestinfo, timeout)
-
-                    If waitfostoredrequestresponse = False Then
+                    If WaitForStoredRequestResponse(storedrequestinfo, timeout) = False Then
                         Throw New Exception("Timeout detected.")
                     End If
 
@@ -240,9 +236,7 @@ Public Class SocketServer
             Throw New Exception("Sending an unspecified response.")
         End If
 
-        Dim data As String = response.GetJsonString()
-
-        client.Send(data)
+        client.Send(response.GetJsonString())
     End Sub
 
     ''' <summary>
