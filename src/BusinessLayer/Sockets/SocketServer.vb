@@ -33,21 +33,21 @@ Public Class SocketServer
         End Try
     End Sub
 
-    Private Sub Client_DisconnectedAndDisposed(e As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient)
+    Private Sub Client_DisconnectedAndDisposed(client As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient)
         Try
-            ConnectedClients.RemoveClient(e.SocketId)
-            OnClientDisconnection(e)
+            ConnectedClients.RemoveClient(client.SocketId)
+            OnClientDisconnection(client)
         Catch ex As Exception
             OnException(ex)
         End Try
     End Sub
 
-    Private Sub Client_DataReceived(e As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient, data As String)
+    Private Sub Client_DataReceived(client As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient, data As String)
         Try
             ' The markers are tested in this order, so a message containing more than one is
             ' handled by the first match only. Text with no marker goes to OnReceive unchanged.
             If data.Contains("{ClientInfo}") Then
-                SetClientInformation(e, data)
+                SetClientInformation(client, data)
             ElseIf data.Contains("{Response}") Then
                 Dim response = TryCast(LORVAVEX.EVRERA.BusinessLayer.CLS_Json.DeserializeObject(data, GetType(Response)), Response)
                 If response IsNot Nothing Then
@@ -56,7 +56,7 @@ Public Class SocketServer
                     ' that does not deserialize is dropped.
                     Dim storedrequestinfo = StoredRequests.FindStoredRequestInfo(response.RequestId)
                     If storedrequestinfo Is Nothing Then
-                        OnResponse(e, response)
+                        OnResponse(client, response)
                     Else
                         ' Setting Response here is what ends the polling in
                         ' WaitForStoredRequestResponse.
@@ -66,10 +66,10 @@ Public Class SocketServer
             ElseIf data.Contains("{Request}") Then
                 Dim request = TryCast(LORVAVEX.EVRERA.BusinessLayer.CLS_Json.DeserializeObject(data, GetType(Request)), Request)
                 If request IsNot Nothing Then
-                    OnRequest(e, request)
+                    OnRequest(client, request)
                 End If
             Else
-                OnReceive(e, data)
+                OnReceive(client, data)
             End If
         Catch ex As Exception
             OnException(ex)
@@ -105,17 +105,17 @@ Public Class SocketServer
         End Try
     End Sub
 
-    Private Sub SetClientInformation(e As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient, data As String)
+    Private Sub SetClientInformation(client As LORVAVEX.EVRERA.TcpSocket.CLS_ConnectedClient, data As String)
         Try
             Dim clientinfo = TryCast(LORVAVEX.EVRERA.BusinessLayer.CLS_Json.DeserializeObject(data, GetType(ClientInfo)), ClientInfo)
-            If e IsNot Nothing AndAlso clientinfo IsNot Nothing Then
-                e.Id = clientinfo.Id
-                e.Module = clientinfo.Module
-                e.Name = clientinfo.Name
-                e.Description = clientinfo.Description
-                e.Alias = clientinfo.Alias
-                e.Data = clientinfo.Data
-                OnClientSetInformation(e)
+            If client IsNot Nothing AndAlso clientinfo IsNot Nothing Then
+                client.Id = clientinfo.Id
+                client.Module = clientinfo.Module
+                client.Name = clientinfo.Name
+                client.Description = clientinfo.Description
+                client.Alias = clientinfo.Alias
+                client.Data = clientinfo.Data
+                OnClientSetInformation(client)
             End If
         Catch ex As Exception
             OnException(ex)
