@@ -230,8 +230,7 @@ Public Class CLS_ServerZeroClient
 
         ' The request is serialized first and then embedded as a string in the envelope, so the
         ' receiver must deserialize twice.
-        Dim requestJson = CLS_Json.SerializeObject(New MessageType() With {.Type = eMessageType.REQUEST, .Data = CLS_Json.SerializeObject(request)})
-        _tcpClient.Send(requestJson)
+        _tcpClient.Send(CLS_Json.SerializeObject(New MessageType() With {.Type = eMessageType.REQUEST, .Data = CLS_Json.SerializeObject(request)}))
 
     End Sub
 
@@ -239,8 +238,7 @@ Public Class CLS_ServerZeroClient
 
         If response Is Nothing Then Throw New Exception("El parametro response es inválido")
 
-        Dim responseJson = CLS_Json.SerializeObject(New MessageType() With {.Type = eMessageType.RESPONSE, .Data = CLS_Json.SerializeObject(response)})
-        _tcpClient.Send(responseJson)
+        _tcpClient.Send(CLS_Json.SerializeObject(New MessageType() With {.Type = eMessageType.RESPONSE, .Data = CLS_Json.SerializeObject(response)}))
 
     End Sub
 #End Region
