@@ -297,9 +297,9 @@ Public Class CLS_ServerZeroClient
                     End If
 
                 Case eMessageType.RESPONSE
-                    Dim Resquest = TryCast(CLS_Json.DeserializeObject(MSG.Data, GetType(Response)), Response)
-                    If Resquest IsNot Nothing Then
-                        RaiseEvent OnResponse(Me, Resquest)
+                    Dim ReceivedResponse = TryCast(CLS_Json.DeserializeObject(MSG.Data, GetType(Response)), Response)
+                    If ReceivedResponse IsNot Nothing Then
+                        RaiseEvent OnResponse(Me, ReceivedResponse)
                     End If
 
                 Case eMessageType.MONITORING_STATUS
