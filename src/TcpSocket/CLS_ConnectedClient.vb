@@ -49,7 +49,7 @@ Namespace TcpSocket
             State.workSocket = ClientSocket
 
             Try
-                ' Same size as StateObject.BufferSize. If BeginReceive fails, the socket is
+                ' If BeginReceive fails, the socket is
                 ' closed, but OnDisconnected is not raised because no handler can be attached yet.
                 ClientSocket.BeginReceive(State.buffer, 0, StateObject.BufferSize, SocketFlags.None, AddressOf ReceiveCallback, State)
             Catch ex As Exception
