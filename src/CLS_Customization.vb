@@ -1,6 +1,5 @@
 ''' <summary>
-''' The calling program's customisation, held by GLOBAL.Customization. Its members come with the
-''' areas that read them.
+''' The calling program's customisation, held by GLOBAL.Customization. It has no members yet.
 ''' </summary>
 Public Class CLS_Customization
 
