@@ -14,7 +14,6 @@ Namespace BusinessLayer
             ) As String
 
             Dim NextCode As String = String.Empty
-            Dim CharCode As Char
             Dim IntCode As Integer
 
             ' Throws for codes over four characters, for "0000", and for any character outside 0-9
@@ -41,8 +40,7 @@ Namespace BusinessLayer
 
                 Else
 
-                    CharCode = GetSymbol36(IntCode)
-                    NextCode = CharCode & NextCode
+                    NextCode = GetSymbol36(IntCode) & NextCode
                     ' Positions left of the incremented one are kept unchanged, e.g. "0009" gives
                     ' "000A".
                     NextCode = ActualCode.Substring(0, ix) & NextCode
@@ -64,7 +62,7 @@ Namespace BusinessLayer
         Public Shared Function GetNextLetter(Letter As String) As String
 
             Dim long_len As Long = Len(Letter)
-            Dim long_string As String
+            Dim current_char As String
 
             ' Increments from the right with carry: "A" to "B", "AZ" to "BA", "ZZ" to "AAA"; an
             ' empty string gives "A".
@@ -78,9 +76,9 @@ Namespace BusinessLayer
 
                 End If
 
-                long_string = Mid(Letter, long_pos, 1)
+                current_char = Mid(Letter, long_pos, 1)
                 ' Lowercase "z" also rolls over, but to uppercase "A".
-                If long_string = "Z" Or long_string = "z" Then
+                If current_char = "Z" Or current_char = "z" Then
 
                     Letter = Left(Letter, long_pos - 1) & "A" & Mid(Letter, long_pos + 1, long_len)
 
@@ -88,7 +86,7 @@ Namespace BusinessLayer
 
                     ' Any other character moves to the next character code, so non-letters are not
                     ' rejected.
-                    Letter = Left(Letter, long_pos - 1) & Chr(Asc(long_string) + 1) & Mid(Letter, long_pos + 1, long_len)
+                    Letter = Left(Letter, long_pos - 1) & Chr(Asc(current_char) + 1) & Mid(Letter, long_pos + 1, long_len)
 
                     Exit For
 
@@ -109,14 +107,14 @@ Namespace BusinessLayer
                 symbol36 As Char
             ) As Integer
 
-            Dim acii_code As Integer, ret_value As Integer
+            Dim ascii_code As Integer, ret_value As Integer
 
-            acii_code = Asc(symbol36)
+            ascii_code = Asc(symbol36)
             ' "A"-"Z" map to 10-35 and digits to 0-9, e.g. "C" (67) gives 12.
-            If acii_code >= 65 And acii_code <= 90 Then
-                ret_value = acii_code - 55
+            If ascii_code >= 65 And ascii_code <= 90 Then
+                ret_value = ascii_code - 55
             Else
-                ret_value = acii_code - 48
+                ret_value = ascii_code - 48
             End If
 
             Return ret_value
@@ -149,11 +147,11 @@ Namespace BusinessLayer
                 symbol36 As Char
             )
 
-            Dim wk As Integer
+            Dim ascii_code As Integer
 
-            wk = Asc(symbol36)
+            ascii_code = Asc(symbol36)
             ' Lowercase letters are rejected.
-            If Not ((wk >= 65 And wk <= 90) Or (wk >= 48 And wk <= 57)) Then
+            If Not ((ascii_code >= 65 And ascii_code <= 90) Or (ascii_code >= 48 And ascii_code <= 57)) Then
                 Throw New System.Exception("Invalid symbol :" & symbol36)
             End If
 
