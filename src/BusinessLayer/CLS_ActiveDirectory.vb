@@ -234,9 +234,9 @@ Namespace BusinessLayer
             If up Is Nothing OrElse up.StructuralObjectClass Is Nothing OrElse up.StructuralObjectClass.Trim.ToUpper <> "USER" Then _
             Return Nothing
 
-            Dim obj As New CLS_ADUser_Info
+            Dim userInfo As New CLS_ADUser_Info
 
-            With obj
+            With userInfo
 
                 ' Enabled is nullable; an unknown state counts as disabled.
                 .Enabled = If(up.Enabled.HasValue, up.Enabled.Value, False)
@@ -268,7 +268,7 @@ Namespace BusinessLayer
 
             End With
 
-            Return obj
+            Return userInfo
         End Function
 
 #End Region
