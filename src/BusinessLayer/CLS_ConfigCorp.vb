@@ -476,8 +476,8 @@ Namespace BusinessLayer
 
 		End Sub
 
-		Private Function EncryptString(ByVal cipherText As String) As String
-			Return CLS_Encryption.Encrypt(cipherText)
+		Private Function EncryptString(ByVal plainText As String) As String
+			Return CLS_Encryption.Encrypt(plainText)
 		End Function
 
 		''' <summary>
