@@ -172,16 +172,16 @@ Namespace BusinessLayer
             Try
                 Dim Result() As Byte = Nothing
 
-                Using sw As New System.IO.FileStream(FileName,
+                Using fs As New System.IO.FileStream(FileName,
                                                      System.IO.FileMode.Open,
                                                      System.IO.FileAccess.Read,
                                                      System.IO.FileShare.Read)
 
                     ' ReDim takes the upper bound, so a file of N bytes gets an N-byte array. A
                     ' 0-byte file gives an empty array.
-                    ReDim Result(sw.Length - 1)
-                    sw.Read(Result, 0, Result.Length)
-                    sw.Close()
+                    ReDim Result(fs.Length - 1)
+                    fs.Read(Result, 0, Result.Length)
+                    fs.Close()
                 End Using
 
                 Return Result
