@@ -54,9 +54,7 @@ Namespace BusinessLayer
         Public Shared Function GetXMLString(ByVal XMLBytes() As Byte) As String
             ' A Nothing array throws. A UTF-8 byte order mark at the start is kept as a leading
             ' U+FEFF character in the result.
-            Dim enc As New UTF8Encoding()
-
-            Return enc.GetString(XMLBytes)
+            Return New UTF8Encoding().GetString(XMLBytes)
         End Function
 
         ''' -----------------------------------------------------------------------------
@@ -94,7 +92,7 @@ Namespace BusinessLayer
         ''' <returns>El atributo encontrado o Nothing en caso que no exista</returns>
         ''' -----------------------------------------------------------------------------
         Public Function GetDocumentAttribute(Document As XmlDocument, AttributeName As String) As XmlAttribute
-            Dim everything As XmlAttribute = Nothing
+            Dim foundAttribute As XmlAttribute = Nothing
 
             ' A missing document or attribute name throws. A document with no root, or without the
             ' attribute, returns Nothing instead.
@@ -104,7 +102,7 @@ Namespace BusinessLayer
                         ' The match ignores case but uses the qualified name, so a prefixed
                         ' attribute needs its prefix. The first match wins.
                         If String.Compare(AttributeName, m_attr.Name, True) = 0 Then
-                            everything = m_attr
+                            foundAttribute = m_attr
 
                             Exit For
                         End If
@@ -114,7 +112,7 @@ Namespace BusinessLayer
                 Throw New ArgumentException("DocumentoXML o AttributeName no pueden ser nulos")
             End If
 
-            Return everything
+            Return foundAttribute
         End Function
 
         ''' -----------------------------------------------------------------------------
@@ -183,14 +181,14 @@ Namespace BusinessLayer
             Return escStr.ToString()
         End Function
 
-        Public Shared Function DeserializeXmlIntoObject(ByVal XmlString As String, Obj As Type) As Object
+        Public Shared Function DeserializeXmlIntoObject(ByVal XmlString As String, TargetType As Type) As Object
             Try
                 ' Blank XML or a Nothing type returns Nothing without an error.
-                If Not String.IsNullOrWhiteSpace(XmlString) AndAlso Obj IsNot Nothing Then
+                If Not String.IsNullOrWhiteSpace(XmlString) AndAlso TargetType IsNot Nothing Then
                     ' The text is re-encoded as UTF-8, so an XML declaration that names a
                     ' different encoding can make the reader fail.
                     Using ms As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(XmlString))
-                        Dim serializer As New XmlSerializer(Obj)
+                        Dim serializer As New XmlSerializer(TargetType)
 
                         Return serializer.Deserialize(ms)
                     End Using
