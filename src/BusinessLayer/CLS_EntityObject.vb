@@ -36,11 +36,10 @@ Public Class CLS_EntityObject
                 If fieldName Is Nothing Then fieldName = info.Name
                 If Row IsNot Nothing AndAlso Row.Table.Columns.Contains(fieldName) Then
                     Dim pType As Type = info.PropertyType
-                    Dim dataType As Type = info.PropertyType
 
                     ' Color and TimeSpan cannot be converted from a column directly. Color is
                     ' stored as its ARGB Integer and TimeSpan as text, matching GetEntityRow.
-                    Select Case dataType
+                    Select Case info.PropertyType
                         Case GetType(Color)
                             pType = GetType(Integer)
 
