@@ -63,8 +63,7 @@ Namespace BusinessLayer
                 With zip
                     ' ReadAllText honours a byte order mark and otherwise assumes UTF-8. The text
                     ' is then stored as UTF-8 under the name SourceFileName, which is not read.
-                    Dim cont As String = IO.File.ReadAllText(ContentPath)
-                    .AddEntry(SourceFileName, cont, System.Text.Encoding.UTF8)
+                    .AddEntry(SourceFileName, IO.File.ReadAllText(ContentPath), System.Text.Encoding.UTF8)
 
                     .Save(TargetZipFile)
                 End With
