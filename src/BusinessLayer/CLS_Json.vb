@@ -13,8 +13,7 @@ Namespace BusinessLayer
         ''' <param name="Obj">Objeto que será convertido.</param>
         ''' <returns></returns>
         Public Shared Function SerializeObject(ByVal Obj As Object) As String
-            Dim ser = New JavaScriptSerializer()
-            Return ser.Serialize(Obj)
+            Return New JavaScriptSerializer().Serialize(Obj)
         End Function
 
         ''' <summary>
@@ -36,8 +35,7 @@ Namespace BusinessLayer
         Public Shared Function DeserializeObject(ByVal Json As String, ByVal TargetType As Type) As Object
             ' Returns Object, so the caller must cast it to TargetType. Complex target types need
             ' a parameterless constructor.
-            Dim ser = New JavaScriptSerializer()
-            Return ser.Deserialize(Json, TargetType)
+            Return New JavaScriptSerializer().Deserialize(Json, TargetType)
         End Function
 #End Region
     End Class
