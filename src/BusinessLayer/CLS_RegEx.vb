@@ -124,10 +124,9 @@ Public Class CLS_RegEx
                 ' on its own.
                 Dim candidate As String = Value.Normalize(System.Text.NormalizationForm.FormD)
                 'Se hace un replace usando expresiones regulares.
-                Dim regex1 As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(Regex)
                 ' Every match of the pattern is removed, so what is left depends entirely on the
                 ' pattern passed in.
-                Return regex1.Replace(candidate, String.Empty)
+                Return New System.Text.RegularExpressions.Regex(Regex).Replace(candidate, String.Empty)
             Else
                 Return Value
             End If
