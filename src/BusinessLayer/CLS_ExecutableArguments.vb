@@ -18,10 +18,10 @@ Namespace BusinessLayer
 
             If CommandLine IsNot Nothing AndAlso CommandLine.Count > 0 Then
                 ' Se buscan todos los strings que tengan 
-                For Each i In CommandLine
+                For Each entry In CommandLine
                     'Los argumentos siempre comienzan con "?"
-                    If CStr(i.Trim()(0)) = "?" Then
-                        Dim MyArrayIfArgs As String() = i.Substring(1).Split("&")
+                    If CStr(entry.Trim()(0)) = "?" Then
+                        Dim MyArrayIfArgs As String() = entry.Substring(1).Split("&")
 
                         If MyArrayIfArgs IsNot Nothing AndAlso MyArrayIfArgs.Count > 0 Then
                             For Each strArg In MyArrayIfArgs
