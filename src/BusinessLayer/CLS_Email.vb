@@ -90,18 +90,17 @@ Public Class CLS_Email
             calendarInvite.AppendLine("END:VCALENDAR")
 
             'save the text file...
-            Dim calFile As String = ""
+            Dim inviteFolder As String = ""
             ' GetCallingAssembly resolves to the assembly that called this method, so the Temp
             ' folder sits beside that caller's binary and can differ between callers.
             Dim parentFolder As String = IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetCallingAssembly().Location), "Temp")
             ' Each call writes into its own GUID-named subfolder, so concurrent invitations never
-            ' overwrite each other's invite.ics. Despite its name, calFile holds this folder's
-            ' path, not the file's.
-            calFile = IO.Path.Combine(parentFolder, Guid.NewGuid().ToString())
+            ' overwrite each other's invite.ics.
+            inviteFolder = IO.Path.Combine(parentFolder, Guid.NewGuid().ToString())
             ' CreateDirectory also creates the Temp parent when it is missing, which is what lets
             ' the sweep below list parentFolder without failing.
-            If (Not IO.Directory.Exists(calFile)) Then IO.Directory.CreateDirectory(calFile)
-            Dim inviteFileName As String = IO.Path.Combine(calFile, "invite.ics")
+            If (Not IO.Directory.Exists(inviteFolder)) Then IO.Directory.CreateDirectory(inviteFolder)
+            Dim inviteFileName As String = IO.Path.Combine(inviteFolder, "invite.ics")
             IO.File.WriteAllText(inviteFileName, calendarInvite.ToString())
 
             'Send Email through SendGrid
@@ -136,9 +135,9 @@ Public Class CLS_Email
 
                 ' The attachment is handed to SendMail as a path, so this call's folder is kept
                 ' until SendMail has returned.
-                If Not String.IsNullOrWhiteSpace(calFile) AndAlso Directory.Exists(calFile) Then
+                If Not String.IsNullOrWhiteSpace(inviteFolder) AndAlso Directory.Exists(inviteFolder) Then
                     Try
-                        Directory.Delete(calFile, True)
+                        Directory.Delete(inviteFolder, True)
                     Catch : End Try
                 End If
             End Try
