@@ -514,8 +514,8 @@ Public Class CLS_Email
                                           ByVal SendMultipleEmails As Boolean
                                         ) As Integer
         Try
-            Dim sText As String
-            Dim emailText() As String
+            Dim receiver As String
+            Dim receivers() As String
             ' the email will be sent via SendGrid's WEB API
             Dim EmailSendingMethod As CLS_ENUMERATORS.eEmailSendingMethod = CLS_EmailSendGrid_BAL.GetEmailSendingMethod()
 
@@ -530,10 +530,10 @@ Public Class CLS_Email
                     ' With SendMultipleEmails, each non-blank address gets its own message, so no
                     ' receiver sees the others; blank entries are skipped. An error part way
                     ' through stops the loop, and earlier messages stay sent.
-                    For Each sText In strTo
-                        If Not String.IsNullOrWhiteSpace(sText) Then
-                            emailText = {sText}
-                            SendGridMail.SendMail(strFrom, displayNameFrom, emailText, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                    For Each receiver In strTo
+                        If Not String.IsNullOrWhiteSpace(receiver) Then
+                            receivers = {receiver}
+                            SendGridMail.SendMail(strFrom, displayNameFrom, receivers, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
                         End If
                     Next
                 Else
@@ -580,8 +580,7 @@ Public Class CLS_Email
                 End If
 
                 'send email through SendGrid
-                Dim SendGridMail = CreateSendGridInstance()
-                SendGridMail.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                CreateSendGridInstance().SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
             Else
                 'Send the Email through the SMTP Client
                 Call CLS_EmailSMTP_BAL.SendEmailMessage(SmtpServer, SmtpPort, SmtpLogin, SmtpPass, strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
@@ -835,12 +834,8 @@ Public Class CLS_Email
     ''' Validation is delegated entirely to the SMTP helper, whichever sending method is configured.
     ''' </summary>
     Public Function IsValidForSend(ByVal EmailConfiguration As EntityObjects.CLS_EmailSenderInfo) As Boolean
-        Dim IsValid As Boolean
-
         Dim oBal As CLS_EmailSMTP_BAL = New CLS_EmailSMTP_BAL()
-        IsValid = oBal.IsValidForSend(EmailConfiguration)
-
-        Return IsValid
+        Return oBal.IsValidForSend(EmailConfiguration)
     End Function
 
     'This method is to check if email address has a valid address
