@@ -371,8 +371,7 @@ Namespace BusinessLayer
                                 If AttachFileList.Length > 0 Then
                                     For Each AttachFileItem As String In AttachFileList
                                         If (AttachFileItem IsNot Nothing) AndAlso (AttachFileItem <> String.Empty) Then
-                                            Dim MimeAttachmentFile As Attachment = New Attachment(AttachFileItem)
-                                            eMail.Attachments.Add(MimeAttachmentFile)
+                                            eMail.Attachments.Add(New Attachment(AttachFileItem))
                                         End If
                                     Next
                                 End If
@@ -399,9 +398,8 @@ Namespace BusinessLayer
                             'Check if the login is provided.
                             If Not String.IsNullOrEmpty(SmtpLogin) AndAlso Not String.IsNullOrEmpty(SmtpPass) Then
                                 'Create an object with the username, and the password
-                                Dim smtpCred As NetworkCredential = New NetworkCredential(SmtpLogin, SmtpPass)
                                 'Let the Smtp client use those credentials
-                                eEnv.Credentials = smtpCred
+                                eEnv.Credentials = New NetworkCredential(SmtpLogin, SmtpPass)
                             End If
 
                             'Send the mail
@@ -459,8 +457,7 @@ Namespace BusinessLayer
                                         If AttachFileList.Length > 0 Then
                                             For Each AttachFileItem As String In AttachFileList
                                                 If (AttachFileItem IsNot Nothing) AndAlso (AttachFileItem <> String.Empty) Then
-                                                    Dim MimeAttachmentFile As Attachment = New Attachment(AttachFileItem)
-                                                    eMail.Attachments.Add(MimeAttachmentFile)
+                                                    eMail.Attachments.Add(New Attachment(AttachFileItem))
                                                 End If
                                             Next
                                         End If
@@ -485,9 +482,8 @@ Namespace BusinessLayer
                                     'Check if the login is provided.
                                     If Not String.IsNullOrEmpty(SmtpLogin) AndAlso Not String.IsNullOrEmpty(SmtpPass) Then
                                         'Create an object with the username, and the password
-                                        Dim smtpCred As NetworkCredential = New NetworkCredential(SmtpLogin, SmtpPass)
                                         'Let the Smtp client use those credentials
-                                        eEnv.Credentials = smtpCred
+                                        eEnv.Credentials = New NetworkCredential(SmtpLogin, SmtpPass)
                                     End If
 
                                     'Send the mail
@@ -577,12 +573,11 @@ Namespace BusinessLayer
                             Next
 
                             'Add the CC address
-                            For Each card_strTo As String In strToCC
+                            For Each cc_item As String In strToCC
                                 ' CC entries are not validated here. A malformed one throws
                                 ' FormatException, and since this overload has no inner catch, the
                                 ' whole send fails with it.
-                                Dim fCardCC As MailAddress = New MailAddress(card_strTo)
-                                eMail.CC.Add(fCardCC)
+                                eMail.CC.Add(New MailAddress(cc_item))
                             Next
 
                             'Format the Message.
@@ -599,8 +594,7 @@ Namespace BusinessLayer
                                 If AttachFileList.Length > 0 Then
                                     For Each AttachFileItem As String In AttachFileList
                                         If (AttachFileItem IsNot Nothing) AndAlso (AttachFileItem <> String.Empty) Then
-                                            Dim MimeAttachmentFile As Attachment = New Attachment(AttachFileItem)
-                                            eMail.Attachments.Add(MimeAttachmentFile)
+                                            eMail.Attachments.Add(New Attachment(AttachFileItem))
                                         End If
                                     Next
                                 End If
@@ -620,9 +614,8 @@ Namespace BusinessLayer
                             'Check if the login is provided.
                             If Not String.IsNullOrEmpty(SmtpLogin) AndAlso Not String.IsNullOrEmpty(SmtpPass) Then
                                 'Create an object with the username, and the password
-                                Dim smtpCred As NetworkCredential = New NetworkCredential(SmtpLogin, SmtpPass)
                                 'Let the Smtp client use those credentials
-                                eEnv.Credentials = smtpCred
+                                eEnv.Credentials = New NetworkCredential(SmtpLogin, SmtpPass)
                             End If
 
                             'Send the mail
@@ -702,9 +695,8 @@ Namespace BusinessLayer
                                 'Check if the login is provided.
                                 If Not String.IsNullOrEmpty(.SmtpLogin) AndAlso Not String.IsNullOrEmpty(.SmtpPassword) Then
                                     'Create an object with the username, and the password
-                                    Dim smtpCred As NetworkCredential = New NetworkCredential(.SmtpLogin, .SmtpPassword)
                                     'Let the Smtp client use those credentials
-                                    eEnv.Credentials = smtpCred
+                                    eEnv.Credentials = New NetworkCredential(.SmtpLogin, .SmtpPassword)
                                 End If
 
                                 'Send the mail.
@@ -765,13 +757,11 @@ Namespace BusinessLayer
                 If AttachFileList IsNot Nothing AndAlso AttachFileList.Count > 0 Then
                     For Each FileItem As String In AttachFileList
                         If (FileItem IsNot Nothing) AndAlso (FileItem <> String.Empty) Then
-                            Dim source As String = FileItem
                             Dim DisplayName As String = System.IO.Path.GetFileNameWithoutExtension(FileItem)
                             If (FileItem <> String.Empty) Then
                                 ' Position equals the body length, so each attachment is placed
                                 ' after the body text.
-                                Dim index As Integer = Int(sBody.Length)
-                                item.Attachments.Add(source, System.Reflection.Missing.Value, index, DisplayName)
+                                item.Attachments.Add(FileItem, System.Reflection.Missing.Value, sBody.Length, DisplayName)
                             End If
                         End If
                     Next
@@ -794,7 +784,7 @@ Namespace BusinessLayer
 
             Try
 
-                Dim sendGrid As CLS_Email = New CLS_Email()
+                Dim oEmailCls As CLS_Email = New CLS_Email()
                 Dim email As CLS_EmailSenderInfo = New CLS_EmailSenderInfo()
 
                 email.SmtpServer = SmtpServer
@@ -837,7 +827,7 @@ Namespace BusinessLayer
 
                 email.ReceiverList = pReceiverCollection
 
-                sendGrid.SendEmailMessage(email)
+                oEmailCls.SendEmailMessage(email)
 
             Catch ex As Exception
                 Throw New Exception(ex.Message)
@@ -916,7 +906,6 @@ Namespace BusinessLayer
         Public Shared Function PerformMailTo(EmailAddress As String, Optional Subject As String = "", Optional Body As String = "") As Boolean
 
             Try
-                Dim result As Boolean = True
                 Dim sCmd As String = EmailAddress
 
                 If LCase(Left(sCmd, 7)) <> "mailto:" Then
@@ -935,7 +924,7 @@ Namespace BusinessLayer
                 ' Hands the link to the shell, which opens the user's default mail client. The
                 ' method returns True or throws.
                 System.Diagnostics.Process.Start(sCmd)
-                Return result
+                Return True
             Catch ex As Exception
                 Dim sMessage As String = String.Format("Error starting email client {0}", ex.Message)
                 Console.WriteLine(sMessage)
