@@ -54,68 +54,56 @@ Public Class CLS_EmailSendGrid_BAL
         ' captured, and the caller then waits for it. GetAwaiter().GetResult() rethrows the
         ' original exception rather than wrapping it in an AggregateException. The other overloads
         ' follow the same pattern.
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean, attachFileList As String(),
                              enableSsl As Boolean, strToCc As String()) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, strToCc)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, strToCc)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean, attachFileList As List(Of String), enableSsl As Boolean, toListCc As List(Of String)) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, toListCc)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, toListCc)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, strTo As String, strSubject As String, strMessage As String) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean, attachFileList As List(Of String), enableSsl As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean, attachFileList As String(), enableSsl As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, strTo As String, strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean, attachFileList As List(Of String)) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList)).GetAwaiter().GetResult())
     End Function
     Public Function SendMail(strFrom As String, displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, strTo As String, strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean, AttachFileList As List(Of String)) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, AttachFileList)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, AttachFileList)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(strFrom As String, displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(strFrom, displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult())
     End Function
 
     ''' <summary>
@@ -123,66 +111,54 @@ Public Class CLS_EmailSendGrid_BAL
     ''' and settles the sender itself.
     ''' </summary>
     Public Function SendMail(displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean, attachFileList As String(),
                              enableSsl As Boolean, strToCc As String()) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, strToCc)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, strToCc)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String,
                              highPriority As Boolean, useHtml As Boolean, attachFileList As List(Of String), enableSsl As Boolean, toListCc As List(Of String)) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, toListCc)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl, toListCc)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, strTo As String, strSubject As String, strMessage As String) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean, attachFileList As List(Of String), enableSsl As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean, attachFileList As String(), enableSsl As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList, enableSsl)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, strTo As String, strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean, attachFileList As List(Of String)) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml, attachFileList)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, strTo As String(), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, strTo As String, strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, strTo, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean, AttachFileList As List(Of String)) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, AttachFileList)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml, AttachFileList)).GetAwaiter().GetResult())
     End Function
 
     Public Function SendMail(displayNameFrom As String, toList As List(Of String), strSubject As String, strMessage As String, highPriority As Boolean, useHtml As Boolean) As ResultEmail
-        Dim Data = Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult()
-        Return GetResultEmail(Data)
+        Return GetResultEmail(Task.Run(Function() _General.SendMail(displayNameFrom, toList, strSubject, strMessage, highPriority, useHtml)).GetAwaiter().GetResult())
     End Function
 
     ''' <summary>
