@@ -172,15 +172,15 @@ Namespace BusinessLayer
                 ' server makes the first name look free.
                 If FileExist(FTPPath + FileName + Extension, UName, PWD) Then
                     Dim Version As Integer = 1
-                    Dim FileName2 As String = String.Format("{0} ({1})", FileName, Version)
+                    Dim NumberedName As String = String.Format("{0} ({1})", FileName, Version)
 
-                    While FileExist(FTPPath + FileName2 + Extension, UName, PWD)
+                    While FileExist(FTPPath + NumberedName + Extension, UName, PWD)
                         Version += 1
-                        FileName2 = String.Format("{0} ({1})", FileName, Version)
+                        NumberedName = String.Format("{0} ({1})", FileName, Version)
 
                     End While
 
-                    FileName = FileName2
+                    FileName = NumberedName
                 End If
 
 
@@ -200,18 +200,18 @@ Namespace BusinessLayer
                 ' A VB array bound is the upper index, so this allocates 2049 bytes. Each read
                 ' fills at most 2048 of them.
                 Dim buffer As Byte() = New Byte(2048) {}
-                Dim flag As Integer = 0
+                Dim readLength As Integer = 0
 
 
                 Dim strm As Stream = request.GetRequestStream()
 
-                flag = fs.Read(buffer, 0, 2048)
+                readLength = fs.Read(buffer, 0, 2048)
 
                 ' Read returns 0 only at the end of the local file, so every chunk is forwarded as
                 ' it is read.
-                While flag <> 0
-                    strm.Write(buffer, 0, flag)
-                    flag = fs.Read(buffer, 0, 2048)
+                While readLength <> 0
+                    strm.Write(buffer, 0, readLength)
+                    readLength = fs.Read(buffer, 0, 2048)
                 End While
 
                 fs.Close()
@@ -250,16 +250,16 @@ Namespace BusinessLayer
 
                 Dim fs As FileStream = File.OpenRead()
                 Dim buffer As Byte() = New Byte(2048) {}
-                Dim flag As Integer = 0
+                Dim readLength As Integer = 0
 
 
                 Dim strm As Stream = request.GetRequestStream()
 
-                flag = fs.Read(buffer, 0, 2048)
+                readLength = fs.Read(buffer, 0, 2048)
 
-                While flag <> 0
-                    strm.Write(buffer, 0, flag)
-                    flag = fs.Read(buffer, 0, 2048)
+                While readLength <> 0
+                    strm.Write(buffer, 0, readLength)
+                    readLength = fs.Read(buffer, 0, 2048)
                 End While
 
                 fs.Close()
@@ -300,15 +300,15 @@ Namespace BusinessLayer
 
                 Dim fs As FileStream = File.OpenRead()
                 Dim buffer As Byte() = New Byte(2048) {}
-                Dim flag As Integer = 0
+                Dim readLength As Integer = 0
 
                 Dim strm As Stream = request.GetRequestStream()
 
-                flag = fs.Read(buffer, 0, 2048)
+                readLength = fs.Read(buffer, 0, 2048)
 
-                While flag <> 0
-                    strm.Write(buffer, 0, flag)
-                    flag = fs.Read(buffer, 0, 2048)
+                While readLength <> 0
+                    strm.Write(buffer, 0, readLength)
+                    readLength = fs.Read(buffer, 0, 2048)
                 End While
 
                 fs.Close()
