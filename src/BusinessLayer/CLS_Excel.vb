@@ -316,8 +316,7 @@ Public Class CLS_Excel
     Public Shared Function GetExcelData(ByVal FileName As String) As DataSet
         Try
             ' Both flags make every cell come back as its displayed text.
-            Dim dset As DataSet = Factory.GetWorkbook(FileName).GetDataSet(SpreadsheetGear.Data.GetDataFlags.FormattedText Or SpreadsheetGear.Data.GetDataFlags.AllText)
-            Return dset
+            Return Factory.GetWorkbook(FileName).GetDataSet(SpreadsheetGear.Data.GetDataFlags.FormattedText Or SpreadsheetGear.Data.GetDataFlags.AllText)
         Catch ex As Exception
             Dim msgEx As String = String.Format("Error al obtener el archivo de Excel:{0}", ex.Message)
             Console.WriteLine(msgEx)
@@ -640,8 +639,7 @@ Public Class CLS_Excel
             ' row.
             Dim DataCat = ds.Tables("Catalogos").Select(String.Format("Catalogo='{0}'", Catalogo))
             If DataCat.Length > 0 Then
-                Dim dtAC69 As DataTable = ds.Tables("Catalogos.Columnas69")
-                Dim dtCat As DataTable = dtAC69.Copy
+                Dim dtCat As DataTable = ds.Tables("Catalogos.Columnas69").Copy
                 If ds IsNot Nothing AndAlso ds.Tables.Contains("Catalogos.A69") AndAlso ds.Tables("Catalogos.A69").Rows.Count > 0 Then
                     If ds IsNot Nothing AndAlso ds.Tables.Contains("Catalogos.Catalogos69") AndAlso ds.Tables("Catalogos.Catalogos69").Rows.Count > 0 Then
                         Dim objC = ds.Tables("Catalogos.Catalogos69").Select(String.Format("ID69={0}", DataCat(0)("CatA69")))
@@ -709,7 +707,7 @@ Public Class CLS_Excel
             ' Skips every line up to and including the first one containing "Anexo_69-"; if no
             ' line has it, the read past the end fails and the method throws.
             Do While boa69 = False
-                If CatalogosCSV.ReadLine.ToString.Contains("Anexo_69-") Then
+                If CatalogosCSV.ReadLine.Contains("Anexo_69-") Then
                     boa69 = True
                 End If
             Loop
@@ -717,8 +715,7 @@ Public Class CLS_Excel
             ' first; NReg of 0 or 1 adds none.
             If NReg > 1 Then
                 For a As Integer = 1 To NReg
-                    Dim dr As DataRow = dt.NewRow
-                    dt.Rows.Add(dr)
+                    dt.Rows.Add(dt.NewRow)
                 Next
             End If
             Do While CatalogosCSV.EndOfStream = False
@@ -800,11 +797,9 @@ Public Class CLS_Excel
                     ' The match is exact and case-sensitive; any other extension, ".XLSX"
                     ' included, is loaded as XLS.
                     If Path.GetExtension(FileName).Equals(".xlsx") Then
-                        Dim wb As DevExpress.Spreadsheet.DocumentFormat = DevExpress.Spreadsheet.DocumentFormat.Xlsx
-                        workbook.LoadDocument(fs, wb)
+                        workbook.LoadDocument(fs, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
                     Else
-                        Dim wb As DevExpress.Spreadsheet.DocumentFormat = DevExpress.Spreadsheet.DocumentFormat.Xls
-                        workbook.LoadDocument(fs, wb)
+                        workbook.LoadDocument(fs, DevExpress.Spreadsheet.DocumentFormat.Xls)
                     End If
                     For i As Integer = 0 To workbook.Worksheets.Count - 1
                         ' LastUsedIndex is zero-based: row 0 is the header and rows 1 to lastRow
