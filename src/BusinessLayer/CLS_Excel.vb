@@ -217,12 +217,12 @@ Public Class CLS_Excel
                 ' Get the worksheets
                 Dim resultSheet As IWorksheet = resultBook.Worksheets("Resultados")
 
-                Dim Cra As IRange = resultSheet.Cells("A1")
+                Dim firstCell As IRange = resultSheet.Cells("A1")
 
                 If AllText Then
-                    Cra.CopyFromDataTable(dt, SpreadsheetGear.Data.SetDataFlags.AllText)
+                    firstCell.CopyFromDataTable(dt, SpreadsheetGear.Data.SetDataFlags.AllText)
                 Else
-                    Cra.CopyFromDataTable(dt, SpreadsheetGear.Data.SetDataFlags.None)
+                    firstCell.CopyFromDataTable(dt, SpreadsheetGear.Data.SetDataFlags.None)
                 End If
 
                 ' An existing file is deleted first; if it is open elsewhere, Delete throws and
@@ -342,28 +342,28 @@ Public Class CLS_Excel
                     Dim IniCol As Integer = 0
                     Dim EndCol As Integer = 0
                     Dim Dt As New DataTable(ws.Name)
-                    For Each rgx As IXLRow In ws.Rows()
-                        For Each lc As IXLCell In rgx.Cells()
+                    For Each xlRow As IXLRow In ws.Rows()
+                        For Each xlCell As IXLCell In xlRow.Cells()
                             ' IniCol is the column of the first cell visited; EndCol is the
                             ' largest column seen in any row.
-                            If IniCol = 0 Then IniCol = lc.Address.ColumnNumber
-                            If (lc.Address.ColumnNumber > EndCol) Then EndCol = lc.Address.ColumnNumber
+                            If IniCol = 0 Then IniCol = xlCell.Address.ColumnNumber
+                            If (xlCell.Address.ColumnNumber > EndCol) Then EndCol = xlCell.Address.ColumnNumber
                         Next
                     Next
-                    For Each rgx As IXLRow In ws.Rows()
+                    For Each xlRow As IXLRow In ws.Rows()
                         ' The first row becomes the column names; repeated header text makes
                         ' Columns.Add throw, and an empty one gets an automatic name.
                         If Tit Then
-                            For Each lc As IXLCell In rgx.Cells(IniCol, EndCol)
-                                Dt.Columns.Add(lc.Value.ToString)
+                            For Each xlCell As IXLCell In xlRow.Cells(IniCol, EndCol)
+                                Dt.Columns.Add(xlCell.Value.ToString)
                             Next
                             Tit = False
                         Else
                             Dt.Rows.Add()
                             Dim NextC As Integer = 0
-                            For Each lc As IXLCell In rgx.Cells(IniCol, EndCol)
+                            For Each xlCell As IXLCell In xlRow.Cells(IniCol, EndCol)
                                 ' Values are placed by position from IniCol and stored as text.
-                                Dt.Rows(Dt.Rows.Count - 1).Item(NextC) = lc.Value.ToString
+                                Dt.Rows(Dt.Rows.Count - 1).Item(NextC) = xlCell.Value.ToString
                                 NextC += 1
                             Next
                         End If
@@ -539,17 +539,17 @@ Public Class CLS_Excel
                         ' and the caller gets a schema error.
                         Col69 = Convert.ToInt32(ds.Tables("Catalogos.A69").Select(String.Format("ID69={0}", DataCat(0)("CatA69")))(0)("ID69"))
                         If ds IsNot Nothing AndAlso ds.Tables.Contains("Catalogos.Columnas69") AndAlso ds.Tables("Catalogos.Columnas69").Rows.Count > 0 Then
-                            Dim objCC69() As DataRow = ds.Tables("Catalogos.Columnas69").Select(String.Format("ID69={0}", Col69))
+                            Dim filasColumnas69() As DataRow = ds.Tables("Catalogos.Columnas69").Select(String.Format("ID69={0}", Col69))
                             ' Declaring every column as text stops the text driver from guessing
                             ' types from the first rows. Example: 5 matching rows give Col1 to
                             ' Col5, plus Col6 when A69 is "SI".
-                            For a As Integer = 1 To objCC69.Length
+                            For a As Integer = 1 To filasColumnas69.Length
                                 writer.WriteLine(String.Format("Col{0}=text", a))
                             Next
                             ' The comparison is exact and case-sensitive; "si" adds no extra
                             ' column.
                             If A69 = "SI" Then
-                                writer.WriteLine(String.Format("Col{0}=text", objCC69.Length + 1)) 'Se agrega esta columna temporal, porque luego se quitará, debido a que los archivos 6.9 están mal
+                                writer.WriteLine(String.Format("Col{0}=text", filasColumnas69.Length + 1)) 'Se agrega esta columna temporal, porque luego se quitará, debido a que los archivos 6.9 están mal
                             End If
                         End If
                     End If
@@ -642,9 +642,9 @@ Public Class CLS_Excel
                 Dim dtCat As DataTable = ds.Tables("Catalogos.Columnas69").Copy
                 If ds IsNot Nothing AndAlso ds.Tables.Contains("Catalogos.A69") AndAlso ds.Tables("Catalogos.A69").Rows.Count > 0 Then
                     If ds IsNot Nothing AndAlso ds.Tables.Contains("Catalogos.Catalogos69") AndAlso ds.Tables("Catalogos.Catalogos69").Rows.Count > 0 Then
-                        Dim objC = ds.Tables("Catalogos.Catalogos69").Select(String.Format("ID69={0}", DataCat(0)("CatA69")))
-                        NCols = Convert.ToInt32(objC(0)("Columnas"))
-                        NReg = Convert.ToInt32(objC(0)("Registros"))
+                        Dim filasCatalogo69 = ds.Tables("Catalogos.Catalogos69").Select(String.Format("ID69={0}", DataCat(0)("CatA69")))
+                        NCols = Convert.ToInt32(filasCatalogo69(0)("Columnas"))
+                        NReg = Convert.ToInt32(filasCatalogo69(0)("Registros"))
                     End If
                     ' Walks backwards so deleting a row does not shift the indexes still to be
                     ' visited.
@@ -676,7 +676,7 @@ Public Class CLS_Excel
                     dtTemp.DefaultView.Sort = "Columna"
                     dtTemp = dtTemp.DefaultView.ToTable
                     If dtTemp IsNot Nothing AndAlso dtTemp.Rows.Count > 0 Then
-                        Dim Objx = dtTemp.Select("Columna>=1")
+                        Dim filasColumna = dtTemp.Select("Columna>=1")
                         ' Adds NCols - 1 generic columns, e.g. NCols = 4 gives Col1, Col2 and
                         ' Col3; NCols of 0 or 1 adds none here.
                         If NCols > 1 Then
@@ -686,7 +686,7 @@ Public Class CLS_Excel
                         End If
                         ' Then one column for each described row kept above, named by its
                         ' Descripcion, in Columna order.
-                        For Each row As DataRow In Objx
+                        For Each row As DataRow In filasColumna
                             If row("Columna").ToString <> "-" And row("Columna").ToString <> String.Empty Then
                                 dt.Columns.Add(row("Descripcion").ToString)
                             End If
@@ -698,10 +698,10 @@ Public Class CLS_Excel
             ' Rewrites the source file in place: each single line-break character followed by a
             ' double quote is removed together with that quote, so a field that continued on a new
             ' line starting with a quote is joined back, and the caller's file is changed on disk.
-            Dim cadctl As String = Regex.Replace(CatalogosCSV.ReadToEnd(), "[\n\r]""", String.Empty)
+            Dim textoCSV As String = Regex.Replace(CatalogosCSV.ReadToEnd(), "[\n\r]""", String.Empty)
             CatalogosCSV.Close()
             CatalogosCSV.Dispose()
-            System.IO.File.WriteAllText(CSVFilePath, cadctl, Encoding.Default)
+            System.IO.File.WriteAllText(CSVFilePath, textoCSV, Encoding.Default)
             CatalogosCSV = New StreamReader(CSVFilePath, Encoding.Default)
             Dim boa69 As Boolean = False
             ' Skips every line up to and including the first one containing "Anexo_69-"; if no
@@ -720,19 +720,19 @@ Public Class CLS_Excel
             End If
             Do While CatalogosCSV.EndOfStream = False
                 Dim CamposLeer() As String = Regex.Split(CatalogosCSV.ReadLine, "[|]{1}")
-                Dim drouc As DataRow = dt.NewRow
+                Dim drow As DataRow = dt.NewRow
                 For cl As Integer = 0 To dt.Columns.Count - 1
                     ' Lines with fewer fields leave the trailing columns DBNull; fields beyond the
                     ' column count are ignored.
                     If CamposLeer.Length = dt.Columns.Count Then
-                        drouc(cl) = CamposLeer(cl)
+                        drow(cl) = CamposLeer(cl)
                     Else
                         If cl <= CamposLeer.Length - 1 Then
-                            drouc(cl) = CamposLeer(cl)
+                            drow(cl) = CamposLeer(cl)
                         End If
                     End If
                 Next
-                dt.Rows.Add(drouc)
+                dt.Rows.Add(drow)
             Loop
             CatalogosCSV.Close()
             CatalogosCSV.Dispose()
