@@ -90,18 +90,17 @@ Public Class CLS_Email
             calendarInvite.AppendLine("END:VCALENDAR")
 
             'save the text file...
-            Dim calFile As String = ""
+            Dim inviteFolder As String = ""
             ' GetCallingAssembly resolves to the assembly that called this method, so the Temp
             ' folder sits beside that caller's binary and can differ between callers.
             Dim parentFolder As String = IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetCallingAssembly().Location), "Temp")
             ' Each call writes into its own GUID-named subfolder, so concurrent invitations never
-            ' overwrite each other's invite.ics. Despite its name, calFile holds this folder's
-            ' path, not the file's.
-            calFile = IO.Path.Combine(parentFolder, Guid.NewGuid().ToString())
+            ' overwrite each other's invite.ics.
+            inviteFolder = IO.Path.Combine(parentFolder, Guid.NewGuid().ToString())
             ' CreateDirectory also creates the Temp parent when it is missing, which is what lets
             ' the sweep below list parentFolder without failing.
-            If (Not IO.Directory.Exists(calFile)) Then IO.Directory.CreateDirectory(calFile)
-            Dim inviteFileName As String = IO.Path.Combine(calFile, "invite.ics")
+            If (Not IO.Directory.Exists(inviteFolder)) Then IO.Directory.CreateDirectory(inviteFolder)
+            Dim inviteFileName As String = IO.Path.Combine(inviteFolder, "invite.ics")
             IO.File.WriteAllText(inviteFileName, calendarInvite.ToString())
 
             'Send Email through SendGrid
@@ -136,9 +135,9 @@ Public Class CLS_Email
 
                 ' The attachment is handed to SendMail as a path, so this call's folder is kept
                 ' until SendMail has returned.
-                If Not String.IsNullOrWhiteSpace(calFile) AndAlso Directory.Exists(calFile) Then
+                If Not String.IsNullOrWhiteSpace(inviteFolder) AndAlso Directory.Exists(inviteFolder) Then
                     Try
-                        Directory.Delete(calFile, True)
+                        Directory.Delete(inviteFolder, True)
                     Catch : End Try
                 End If
             End Try
@@ -515,8 +514,8 @@ Public Class CLS_Email
                                           ByVal SendMultipleEmails As Boolean
                                         ) As Integer
         Try
-            Dim sText As String
-            Dim emailText() As String
+            Dim receiver As String
+            Dim receivers() As String
             ' the email will be sent via SendGrid's WEB API
             Dim EmailSendingMethod As CLS_ENUMERATORS.eEmailSendingMethod = CLS_EmailSendGrid_BAL.GetEmailSendingMethod()
 
@@ -531,10 +530,10 @@ Public Class CLS_Email
                     ' With SendMultipleEmails, each non-blank address gets its own message, so no
                     ' receiver sees the others; blank entries are skipped. An error part way
                     ' through stops the loop, and earlier messages stay sent.
-                    For Each sText In strTo
-                        If Not String.IsNullOrWhiteSpace(sText) Then
-                            emailText = {sText}
-                            SendGridMail.SendMail(strFrom, displayNameFrom, emailText, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                    For Each receiver In strTo
+                        If Not String.IsNullOrWhiteSpace(receiver) Then
+                            receivers = {receiver}
+                            SendGridMail.SendMail(strFrom, displayNameFrom, receivers, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
                         End If
                     Next
                 Else
@@ -581,8 +580,7 @@ Public Class CLS_Email
                 End If
 
                 'send email through SendGrid
-                Dim SendGridMail = CreateSendGridInstance()
-                SendGridMail.SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
+                CreateSendGridInstance().SendMail(strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
             Else
                 'Send the Email through the SMTP Client
                 Call CLS_EmailSMTP_BAL.SendEmailMessage(SmtpServer, SmtpPort, SmtpLogin, SmtpPass, strFrom, displayNameFrom, strTo, strSubject, strMessage, HighPriority, UseHTML, AttachFileList, EnableSSL)
@@ -836,12 +834,8 @@ Public Class CLS_Email
     ''' Validation is delegated entirely to the SMTP helper, whichever sending method is configured.
     ''' </summary>
     Public Function IsValidForSend(ByVal EmailConfiguration As EntityObjects.CLS_EmailSenderInfo) As Boolean
-        Dim IsValid As Boolean
-
         Dim oBal As CLS_EmailSMTP_BAL = New CLS_EmailSMTP_BAL()
-        IsValid = oBal.IsValidForSend(EmailConfiguration)
-
-        Return IsValid
+        Return oBal.IsValidForSend(EmailConfiguration)
     End Function
 
     'This method is to check if email address has a valid address
