@@ -20,7 +20,7 @@ Public Class CTRL_MENSAJES
     Private _bindingManagerOn As Boolean = True
     '*************** TEMPORIZADOR PARA SALUDO *******************
 
-    Dim TEMP As System.Windows.Forms.Timer
+    Dim Temporizador As System.Windows.Forms.Timer
     Dim Contador As Integer
     ''' <summary>
     ''' These three arrays are parallel and are rebuilt by whichever validation ran last.
@@ -85,11 +85,11 @@ Public Class CTRL_MENSAJES
 
                 ' Read mode only; this timer marks the current message as read. It is disposed
                 ' with the control, so no tick comes after the control is closed.
-                TEMP = New System.Windows.Forms.Timer
-                AddHandler TEMP.Tick, AddressOf TimerCortinascb_Tick
-                AddHandler Me.Disposed, Sub() TEMP.Dispose()
-                TEMP.Interval = 1000
-                TEMP.Enabled = True
+                Temporizador = New System.Windows.Forms.Timer
+                AddHandler Temporizador.Tick, AddressOf Temporizador_Tick
+                AddHandler Me.Disposed, Sub() Temporizador.Dispose()
+                Temporizador.Interval = 1000
+                Temporizador.Enabled = True
 
                 'Ocultar los botones
                 bteditar.Enabled = False
@@ -125,7 +125,7 @@ Public Class CTRL_MENSAJES
     '****************** ENVIAR ******************************
     Private Sub bteditar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bteditar.Click
         Dim iUsuarios As Integer
-        Dim x As Integer = 0
+        Dim nDestinos As Integer = 0
         Try
 
             If txtmensaje.Text.Trim.Length = 0 Then
@@ -135,8 +135,8 @@ Public Class CTRL_MENSAJES
             Else
                 ' Sending goes ahead when at least one recipient resolves, even if others were
                 ' unknown. Only a count of 0 stops it.
-                x = Validar_destinos_mensaje(txtmensaje.Text.Trim)
-                If x = 0 Then
+                nDestinos = Validar_destinos_mensaje(txtmensaje.Text.Trim)
+                If nDestinos = 0 Then
                     MessageBox.Show("Error en la información de los destinos, no puede enviarse el mensaje porque no existen los destinos", "Envio de mensajes")
                     txtmensaje.Focus()
                     Exit Sub
@@ -156,7 +156,7 @@ Public Class CTRL_MENSAJES
 
             ' The same m_Mensaje is saved once per recipient with only Destino changed. If Save
             ' throws, the remaining recipients are skipped, but those already saved stay saved.
-            For iUsuarios = 1 To x
+            For iUsuarios = 1 To nDestinos
                 ' Establecer destino 
                 m_Mensaje.Destino = Usuarios_envio_id(iUsuarios - 1)
                 ' Guardar mensaje 
@@ -216,7 +216,7 @@ Public Class CTRL_MENSAJES
 
 
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnprimero.Click
+    Private Sub btnprimero_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnprimero.Click
     End Sub
 
     '****************** REGRESAR ******************************
@@ -234,7 +234,7 @@ Public Class CTRL_MENSAJES
             If Me.BindingContext(Mensajes).Position >= 0 Then
                 ' Obtener la fecha del registro 
                 lblfecha.Text = CDate(Mensajes.Rows(Me.BindingContext(Mensajes).Position)("men_Hora_forma")).ToLongDateString
-                TEMP.Enabled = True
+                Temporizador.Enabled = True
             End If
         End If
 
@@ -248,7 +248,7 @@ Public Class CTRL_MENSAJES
             If Me.BindingContext(Mensajes).Position >= 0 Then
                 ' Obtener la fecha del registro 
                 lblfecha.Text = CDate(Mensajes.Rows(Me.BindingContext(Mensajes).Position)("men_Hora_forma")).ToLongDateString
-                TEMP.Enabled = True
+                Temporizador.Enabled = True
             End If
         End If
 
@@ -331,16 +331,16 @@ Public Class CTRL_MENSAJES
     ' Abrir ayuda 
     Private Sub ayudamensaje()
         Try
-            Dim bResult As String
+            Dim sResult As String
 
             ' Mostrar ventana ayuda 
-            bResult = Funciones.ayudaMultiplex_(CLS_USUARIO.GetAllUsuario_, txtmensaje.Text.Trim, "CAPTURE EL NOMBRE DEL USUARIO:", "NOMBRE", "CORP_USERS_NAME", "INICIALES", "CORP_USERS_INITIALS", String.Empty, String.Empty, String.Empty, String.Empty)
+            sResult = Funciones.ayudaMultiplex_(CLS_USUARIO.GetAllUsuario_, txtmensaje.Text.Trim, "CAPTURE EL NOMBRE DEL USUARIO:", "NOMBRE", "CORP_USERS_NAME", "INICIALES", "CORP_USERS_INITIALS", String.Empty, String.Empty, String.Empty, String.Empty)
 
             ' Obtener valor 
-            If bResult.Length > 0 Then
+            If sResult.Length > 0 Then
                 ' Revalidating rewrites txtdestino with names and rebuilds the recipient arrays.
                 ' An empty result, as from a cancelled lookup, clears both boxes.
-                txtmensaje.Text = bResult
+                txtmensaje.Text = sResult
                 Validar_destinos_mensaje(txtmensaje.Text.Trim)
             Else
                 txtmensaje.Text = String.Empty
@@ -354,12 +354,12 @@ Public Class CTRL_MENSAJES
 
     Private Sub ayudamensajeorigen()
         Try
-            Dim bResult As String
+            Dim sResult As String
             ' Mostrar ventana ayuda
-            bResult = Funciones.ayudaMultiplex_(CLS_USUARIO.GetAllUsuario_, txtdestino.Text.Trim, "CAPTURE EL NOMBRE DEL USUARIO:", "INICIALES", "CORP_USERS_INITIALS", "NOMBRE", "CORP_USERS_NAME", String.Empty, String.Empty, String.Empty, String.Empty)
+            sResult = Funciones.ayudaMultiplex_(CLS_USUARIO.GetAllUsuario_, txtdestino.Text.Trim, "CAPTURE EL NOMBRE DEL USUARIO:", "INICIALES", "CORP_USERS_INITIALS", "NOMBRE", "CORP_USERS_NAME", String.Empty, String.Empty, String.Empty, String.Empty)
             ' Obtener valor 
-            If bResult.Length > 0 Then
-                txtdestino.Text = bResult
+            If sResult.Length > 0 Then
+                txtdestino.Text = sResult
                 ' The reverse lookup turns names into initials in txtmensaje and refills the same
                 ' recipient arrays.
                 validar_usuarioporniombre(txtdestino.Text.Trim)
@@ -374,13 +374,13 @@ Public Class CTRL_MENSAJES
 
     Private Sub ayudamensajenombre()
         Try
-            Dim bresult As System.Data.DataRow
+            Dim drResult As System.Data.DataRow
             ' Mostrar ventana ayuda 
-            bresult = Funciones.ayudaF4x_(CLS_USUARIO.GetAllUsuario_, txtsender.Text.Trim, "CAPTURE EL NOMBRE DEL USUARIO:", "INICIALES", "CORP_USERS_INITIALS", "NOMBRE", "CORP_USERS_NAME", String.Empty, String.Empty, String.Empty, String.Empty)
+            drResult = Funciones.ayudaF4x_(CLS_USUARIO.GetAllUsuario_, txtsender.Text.Trim, "CAPTURE EL NOMBRE DEL USUARIO:", "INICIALES", "CORP_USERS_INITIALS", "NOMBRE", "CORP_USERS_NAME", String.Empty, String.Empty, String.Empty, String.Empty)
             ' Obtener valor 
-            If bresult IsNot Nothing Then
+            If drResult IsNot Nothing Then
                 ' Only the initials column of the chosen row is used.
-                txtsender.Text = bresult("INICIALES")
+                txtsender.Text = drResult("INICIALES")
             End If
         Catch ex As Exception
             MessageBox.Show("Error al leer la ayuda : " & ex.Message)
@@ -450,13 +450,13 @@ Public Class CTRL_MENSAJES
     ''' The timer is one-shot. Each tick disables it, and navigation re-enables it, so every message
     ''' shown is processed about one second after it appears.
     ''' </summary>
-    Private Sub TimerCortinascb_Tick(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub Temporizador_Tick(ByVal sender As System.Object, ByVal e As EventArgs)
         Dim Status As String
         Dim Confirmacion As Boolean
         Dim i As Integer
 
         ' Deshabilitar timer
-        TEMP.Enabled = False
+        Temporizador.Enabled = False
 
         ' Obtener estado actual del mensaje 
         i = Me.BindingContext(Mensajes).Position
@@ -484,12 +484,12 @@ Public Class CTRL_MENSAJES
 
     Private Function Enviar_Mensaje_Email(ByVal Info As CLS_MENSAJE, ByVal eml As String) As Integer
         Try
-            Dim str As String
+            Dim cuerpo As String
             ' CR becomes '#' and '%' is dropped, while LF is kept. "Hola" CR LF "50%" becomes
             ' "Hola#" LF "50".
-            str = Info.Linea1.Replace(Chr(13), "#"c)
-            str = str.Replace("%", String.Empty)
-            Enviar_Mensaje_Email = Funciones.SendMail(("Creador del mensaje: " & Info.Sender & " " & "Fecha/Hora" & " " & Info.Fecha.ToString), eml, str)
+            cuerpo = Info.Linea1.Replace(ControlChars.Cr, "#"c)
+            cuerpo = cuerpo.Replace("%", String.Empty)
+            Enviar_Mensaje_Email = Funciones.SendMail(("Creador del mensaje: " & Info.Sender & " " & "Fecha/Hora" & " " & Info.Fecha.ToString), eml, cuerpo)
         Catch ex As Exception
             MessageBox.Show("Error al enviar correo: " & ex.Message)
             ' Returns -1 on any exception, otherwise the SendMail result.
@@ -557,14 +557,14 @@ Public Class CTRL_MENSAJES
 
     End Function
 
-    Private Function validar_usuarioporniombre(ByVal inicialesMSj As String) As Integer
+    Private Function validar_usuarioporniombre(ByVal nombresMsj As String) As Integer
 
         'extraer de un string con punto y coma los nombres de USUARIO destinos(MULTIPLES)
         Dim listitem As String
         Dim Usuario As CLS_USUARIO
         Dim i As Integer
         Dim v_destino As Integer
-        Dim iniciales() As String = inicialesMSj.Split(";"c)
+        Dim nombres() As String = nombresMsj.Split(";"c)
         listitem = String.Empty
 
         v_destino = 0
@@ -574,8 +574,8 @@ Public Class CTRL_MENSAJES
 
         Try
             Me.Cursor = Cursors.WaitCursor
-            For i = 1 To iniciales.Length
-                Usuario = CLS_USUARIO.GetUserByName_(iniciales(i - 1).Trim)
+            For i = 1 To nombres.Length
+                Usuario = CLS_USUARIO.GetUserByName_(nombres(i - 1).Trim)
                 If Usuario Is Nothing Then
                     listitem = listitem + "#::ERROR::#"
                 Else
