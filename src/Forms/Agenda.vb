@@ -8,17 +8,17 @@ Namespace Forms
 Public Class Agenda
     Inherits System.Windows.Forms.Form
 
-    Private asy As DataAccess.CLS_DATA
-    Private asz As DataSet
-    Private ata As Boolean
-    Private atb As Boolean
+    Private m_Data As DataAccess.CLS_DATA
+    Private m_DataSet As DataSet
+    Private m_BuscarAlSalir As Boolean
+    Private m_Existe As Boolean
     Private atc As Integer
 
     Public Sub New()
         MyBase.New()
 
-        ata = True
-        atb = False
+        m_BuscarAlSalir = True
+        m_Existe = False
         atc = -1
         InitializeComponent()
     End Sub
@@ -27,8 +27,8 @@ Public Class Agenda
     Public Sub New(ByVal path As String)
         MyBase.New()
 
-        ata = True
-        atb = False
+        m_BuscarAlSalir = True
+        m_Existe = False
         atc = -1
         InitializeComponent()
     End Sub
@@ -36,22 +36,22 @@ Public Class Agenda
 
     Private Sub Agenda_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' PrimaryKey takes an array, so the single key column goes in a one-element array.
-        Dim dcrows(0) As DataColumn
+        Dim dcLlave(0) As DataColumn
 
         Try
 
-            Me.asy = New DataAccess.CLS_DATA([GLOBAL].CONFIG.CONN_STRING_PASS)
-            Me.asz = New DataSet(am.gs(1897518439))
+            Me.m_Data = New DataAccess.CLS_DATA([GLOBAL].CONFIG.CONN_STRING_PASS)
+            Me.m_DataSet = New DataSet(am.gs(1897518439))
 
 
             'cargas los datos
-            Me.asy.SetDataAdapter_(am.gs(1897518482))
-            Me.asy.DataAdapter.Fill(Me.asz, am.gs(1897518513))
-            If Me.asz.Tables.Count > 0 Then
-                dcrows(0) = Me.asz.Tables(0).Columns(am.gs(1897487895))
+            Me.m_Data.SetDataAdapter_(am.gs(1897518482))
+            Me.m_Data.DataAdapter.Fill(Me.m_DataSet, am.gs(1897518513))
+            If Me.m_DataSet.Tables.Count > 0 Then
+                dcLlave(0) = Me.m_DataSet.Tables(0).Columns(am.gs(1897487895))
                 ' Rows.Find needs a primary key on the table, or it throws. The key is set only
                 ' when Fill returned at least one table.
-                Me.asz.Tables(0).PrimaryKey = dcrows
+                Me.m_DataSet.Tables(0).PrimaryKey = dcLlave
             End If
 
             ' Delete stays off until a code is typed or picked.
@@ -61,30 +61,26 @@ Public Class Agenda
             MessageBox.Show(am.gs(1897518526) & ex.Message)
         End Try
     End Sub
-    Private Sub Agenda_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCode.KeyPress
-        If e.KeyChar = Chr(13) Then
+    Private Sub txtCode_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCode.KeyPress
+        If e.KeyChar = ControlChars.Cr Then
             ' Enter becomes a TAB, so focus moves to the next control in TabIndex order.
             Keysend.Sendkey("{TAB}", 0)
         End If
     End Sub
-    Private Sub txtName_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDepartment.KeyPress
-        If e.KeyChar = Chr(13) Then
+    Private Sub txtDepartment_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDepartment.KeyPress
+        If e.KeyChar = ControlChars.Cr Then
             Keysend.Sendkey("{TAB}", 0)
         End If
     End Sub
 
-    Private Sub Agenda_KeyPress1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPhone.KeyPress
-        If e.KeyChar = Chr(13) Then
+    Private Sub txtPhone_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPhone.KeyPress
+        If e.KeyChar = ControlChars.Cr Then
             Keysend.Sendkey("{TAB}", 0)
         End If
     End Sub
 
-    ''' <summary>
-    ''' Handler names here do not match their controls. Go by the Handles clause: this one serves
-    ''' txtOthers.
-    ''' </summary>
-    Private Sub txtCode_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtOthers.KeyPress
-        If e.KeyChar = Chr(13) Then
+    Private Sub txtOthers_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtOthers.KeyPress
+        If e.KeyChar = ControlChars.Cr Then
             Keysend.Sendkey("{TAB}", 0)
         End If
 
@@ -95,8 +91,8 @@ Public Class Agenda
         End If
     End Sub
 
-    Private Sub txtPhone_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAddress.KeyPress
-        If e.KeyChar = Chr(13) Then
+    Private Sub txtAddress_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAddress.KeyPress
+        If e.KeyChar = ControlChars.Cr Then
             Keysend.Sendkey("{TAB}", 0)
         End If
 
@@ -105,8 +101,8 @@ Public Class Agenda
         End If
     End Sub
 
-    Private Sub txtContacto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtName.KeyPress
-        If e.KeyChar = Chr(13) Then
+    Private Sub txtName_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtName.KeyPress
+        If e.KeyChar = ControlChars.Cr Then
             Keysend.Sendkey("{TAB}", 0)
         End If
 
@@ -125,8 +121,8 @@ Public Class Agenda
 
         Try
             If Me.Validar Then
-                If Not (Me.atb) Then
-                    drowt = Me.asz.Tables(0).NewRow()
+                If Not (Me.m_Existe) Then
+                    drowt = Me.m_DataSet.Tables(0).NewRow()
 
                     drowt(am.gs(1897487895)) = Me.txtCode.Text.Trim
                     drowt(am.gs(1897518558)) = Me.txtDepartment.Text.Trim
@@ -139,13 +135,13 @@ Public Class Agenda
                     ' If the code is already in the table, Rows.Add throws on the duplicate key.
                     ' The empty Catch below swallows it, so no message is shown and the fields are
                     ' not cleared.
-                    Me.asz.Tables(0).Rows.Add(drowt)
+                    Me.m_DataSet.Tables(0).Rows.Add(drowt)
 
                 Else
 
                     ' The row is found by the trimmed code, which is the primary key set in
                     ' Agenda_Load.
-                    drowt = Me.asz.Tables(0).Rows.Find(Me.txtCode.Text.Trim)
+                    drowt = Me.m_DataSet.Tables(0).Rows.Find(Me.txtCode.Text.Trim)
 
                     drowt(am.gs(1897487895)) = Me.txtCode.Text.Trim
                     drowt(am.gs(1897518558)) = Me.txtDepartment.Text.Trim
@@ -161,7 +157,7 @@ Public Class Agenda
 
                 MessageBox.Show(am.gs(1897518101), am.gs(1897518129), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Me.txtCode.Focus()
-                ' Clearing txtCode fires txtCode_TextChanged_1, which disables Delete again.
+                ' Clearing txtCode fires txtCode_TextChanged, which disables Delete again.
                 Me.Limpiar()
 
             End If
@@ -173,18 +169,18 @@ Public Class Agenda
 
     Private Sub txtCode_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCode.KeyDown
         If e.KeyCode = Keys.F4 Then
-            ' ata must go back to True after the lookup, or txtCode would never again fill the
+            ' m_BuscarAlSalir must go back to True after the lookup, or txtCode would never again fill the
             ' fields when it loses focus.
-            Me.ata = False
+            Me.m_BuscarAlSalir = False
             Me.Ayudaf4()
-            Me.ata = True
+            Me.m_BuscarAlSalir = True
         End If
     End Sub
 
     Private Sub Ayudaf4()
         Dim drowt As DataRow
 
-        drowt = Funciones.ayudaF4x_(Me.asz.Tables(am.gs(1897518513)), Me.txtCode.Text.Trim, am.gs(1897518169), am.gs(1897487895), am.gs(1897488542), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty)
+        drowt = Funciones.ayudaF4x_(Me.m_DataSet.Tables(am.gs(1897518513)), Me.txtCode.Text.Trim, am.gs(1897518169), am.gs(1897487895), am.gs(1897488542), String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty)
         If Not (drowt Is Nothing) Then
             Me.txtCode.Text = drowt(am.gs(1897487895))
             Me.txtDepartment.Text = drowt(am.gs(1897518558))
@@ -204,7 +200,7 @@ Public Class Agenda
         Me.StatusBar1.Panels(1).Text = am.gs(1897518149)
     End Sub
 
-    Private Sub txtName_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDepartment.GotFocus
+    Private Sub txtDepartment_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDepartment.GotFocus
         Me.StatusBar1.Panels(1).Text = String.Empty
     End Sub
 
@@ -212,7 +208,7 @@ Public Class Agenda
         Me.StatusBar1.Panels(1).Text = String.Empty
     End Sub
 
-    Private Sub txtContacto_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOthers.GotFocus
+    Private Sub txtOthers_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOthers.GotFocus
         Me.StatusBar1.Panels(1).Text = String.Empty
     End Sub
 
@@ -220,7 +216,7 @@ Public Class Agenda
         Me.StatusBar1.Panels(1).Text = String.Empty
     End Sub
 
-    Private Sub txtName_Enter_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtName.GotFocus
+    Private Sub txtName_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtName.GotFocus
         Me.StatusBar1.Panels(1).Text = String.Empty
     End Sub
 
@@ -230,15 +226,15 @@ Public Class Agenda
 
     Private Sub Enlazar()
         Me.Desenlazar()
-        Me.txtCode.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518224))
+        Me.txtCode.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518224))
 
-        Me.txtDepartment.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518239))
-        Me.txtOthers.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518217))
-        Me.txtPhone.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518259))
+        Me.txtDepartment.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518239))
+        Me.txtOthers.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518217))
+        Me.txtPhone.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518259))
 
-        Me.txtAddress.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518266))
-        Me.txtName.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518244))
-        Me.txtEmail.DataBindings.Add(am.gs(1897512596), Me.asz.Tables(am.gs(1897518179)), am.gs(1897518254))
+        Me.txtAddress.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518266))
+        Me.txtName.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518244))
+        Me.txtEmail.DataBindings.Add(am.gs(1897512596), Me.m_DataSet.Tables(am.gs(1897518179)), am.gs(1897518254))
 
     End Sub
 
@@ -263,14 +259,14 @@ Public Class Agenda
         Me.txtNombre.Text = String.Empty
     End Sub
 
-    Private Sub txtCode_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCode.LostFocus
+    Private Sub txtCode_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCode.LostFocus
         Dim drowt As DataRow
 
-        ' ata is False only while Ayudaf4 runs. That stops this handler from searching on a
+        ' m_BuscarAlSalir is False only while Ayudaf4 runs. That stops this handler from searching on a
         ' half-typed code and clearing the fields when txtCode loses focus during the lookup.
-        If Me.ata Then
+        If Me.m_BuscarAlSalir Then
             If Me.txtCode.Text.Trim <> String.Empty Then
-                drowt = Me.asz.Tables(am.gs(1897518513)).Rows.Find(Me.txtCode.Text.Trim)
+                drowt = Me.m_DataSet.Tables(am.gs(1897518513)).Rows.Find(Me.txtCode.Text.Trim)
                 If Not (drowt Is Nothing) Then
                     Me.txtCode.Text = drowt(am.gs(1897487895))
                     Me.txtDepartment.Text = drowt(am.gs(1897518558))
@@ -286,11 +282,11 @@ Public Class Agenda
                     Me.txtNombre.Text = drowt(am.gs(1897488221)).ToString.Trim
 
 
-                    ' atb tells btnSave_Click whether to update this existing row or add a new
+                    ' m_Existe tells btnSave_Click whether to update this existing row or add a new
                     ' one. It is set only here, when txtCode loses focus.
-                    Me.atb = True
+                    Me.m_Existe = True
                 Else
-                    Me.atb = False
+                    Me.m_Existe = False
 
                     Me.txtDepartment.Text = String.Empty
 
@@ -313,7 +309,7 @@ Public Class Agenda
         Dim drowt As DataRow
 
         Try
-            drowt = Me.asz.Tables(am.gs(1897518513)).Rows.Find(Me.txtCode.Text)
+            drowt = Me.m_DataSet.Tables(am.gs(1897518513)).Rows.Find(Me.txtCode.Text)
             If Not (drowt Is Nothing) Then
                 If (MessageBox.Show(am.gs(1897518296), am.gs(1897497756), MessageBoxButtons.YesNo, MessageBoxIcon.Question)) = DialogResult.Yes Then
                     ' Delete only marks the row. The database row goes away when Agenda_Dispose
@@ -333,33 +329,33 @@ Public Class Agenda
             ' This is the only place changes reach the database. Update sends rows added in
             ' btnSave_Click, rows edited, and rows marked by Delete in btnDelete_Click. If it
             ' fails, the edits made in this session are lost.
-            Me.asy.DataAdapter.Update(Me.asz.Tables(am.gs(1897518513)))
+            Me.m_Data.DataAdapter.Update(Me.m_DataSet.Tables(am.gs(1897518513)))
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
     End Sub
 
     Private Function Validar() As Boolean
-        Dim insb As Boolean
+        Dim valido As Boolean
 
-        insb = True
+        valido = True
 
         ' Only the code is required. Every other field may be saved empty.
         If Me.txtCode.Text.Trim = String.Empty Then
             MessageBox.Show(am.gs(1897518869), am.gs(1897498094), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            insb = False
+            valido = False
             Me.txtCode.Focus()
         End If
 
 
-        Return insb
+        Return valido
     End Function
 
     Private Sub btnCancel_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
     End Sub
 
-    Private Sub txtCode_TextChanged_1(ByVal sender As Object, ByVal e As EventArgs) Handles txtCode.TextChanged
+    Private Sub txtCode_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtCode.TextChanged
         ' Delete is enabled for any non-blank code, even one with no row. In that case
         ' btnDelete_Click finds nothing and does nothing.
         If Me.txtCode.Text.Trim.Length = 0 Then
@@ -369,7 +365,7 @@ Public Class Agenda
         End If
     End Sub
 
-    Private Sub txtOthers_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles txtNombre.GotFocus
+    Private Sub txtNombre_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles txtNombre.GotFocus
         Me.StatusBar1.Panels(1).Text = String.Empty
     End Sub
 
@@ -377,10 +373,10 @@ Public Class Agenda
     ''' <summary>
     ''' Double-click runs the same guarded lookup as F4.
     ''' </summary>
-    Private Sub Agenda_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles txtCode.DoubleClick
-        Me.ata = False
+    Private Sub txtCode_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles txtCode.DoubleClick
+        Me.m_BuscarAlSalir = False
         Me.Ayudaf4()
-        Me.ata = True
+        Me.m_BuscarAlSalir = True
     End Sub
 End Class
 End Namespace
