@@ -20,22 +20,22 @@ Public Class frmFAQSubjects
 #End Region
 
     ''' <summary>
-    ''' The same instance loads the list in Form1_Load and writes it back in btnSave_Click, so
+    ''' The same instance loads the list in frmFAQSubjects_Load and writes it back in btnSave_Click, so
     ''' Update uses the adapter set up by that SELECT.
     ''' </summary>
-    Private m_CLS_Data_Oracle As New DataAccess.CLS_DATA([GLOBAL].CONFIG.CONN_STRING_PASS)
+    Private m_CLS_Data As New DataAccess.CLS_DATA([GLOBAL].CONFIG.CONN_STRING_PASS)
     Private m_DataTable As New DataTable
 
     ''' <summary>
     ''' With no rows, the rename button stays disabled until a subject is added.
     ''' </summary>
-    Private Sub Form1_Load(Optional ByVal sender As System.Object = Nothing, Optional ByVal e As System.EventArgs = Nothing) Handles MyBase.Load
+    Private Sub frmFAQSubjects_Load(Optional ByVal sender As System.Object = Nothing, Optional ByVal e As System.EventArgs = Nothing) Handles MyBase.Load
 
         'Instancia
-        m_CLS_Data_Oracle.SetDataAdapter_("SELECT DISTINCT ASUNTO, ID_ASUNTO FROM DATOS_ASUNTOS ORDER BY ASUNTO")
+        m_CLS_Data.SetDataAdapter_("SELECT DISTINCT ASUNTO, ID_ASUNTO FROM DATOS_ASUNTOS ORDER BY ASUNTO")
 
         'Fill
-        m_CLS_Data_Oracle.DataAdapter.Fill(m_DataTable)
+        m_CLS_Data.DataAdapter.Fill(m_DataTable)
 
         'SIN TEMAS NO PERMITIMOS ELIMINAR EL ASUNTO
         If m_DataTable.Rows.Count() = 0 Then btnSaveNewSubject.Enabled = False
@@ -96,23 +96,23 @@ Public Class frmFAQSubjects
             Dim l_Random As New Random(Now.Millisecond)
 
             'Agregamos
-            Dim Nueva_Celda As DataRow
+            Dim Nueva_Fila As DataRow
 
             'Creamos la nueva Celda
-            Nueva_Celda = m_DataTable.NewRow
+            Nueva_Fila = m_DataTable.NewRow
 
             'Llenamos Propiedades
-            Nueva_Celda.Item("ASUNTO") = txtNewSubject.Text.Trim
+            Nueva_Fila.Item("ASUNTO") = txtNewSubject.Text.Trim
             ' New rows get a random ID from 1000 to 9999, since Next excludes its upper bound, drawn
             ' again while a row already holds it.
-            Do : Nueva_Celda.Item("ID_ASUNTO") = l_Random.Next(1000, 10000)
-            Loop While m_DataTable.Select("ID_ASUNTO = " & Nueva_Celda.Item("ID_ASUNTO")).Length > 0
+            Do : Nueva_Fila.Item("ID_ASUNTO") = l_Random.Next(1000, 10000)
+            Loop While m_DataTable.Select("ID_ASUNTO = " & Nueva_Fila.Item("ID_ASUNTO")).Length > 0
 
             'Agregamos
-            m_DataTable.Rows.Add(Nueva_Celda)
+            m_DataTable.Rows.Add(Nueva_Fila)
 
             'Seleccionamos
-            lstSubjects.SelectedValue = Nueva_Celda.Item("ID_ASUNTO")
+            lstSubjects.SelectedValue = Nueva_Fila.Item("ID_ASUNTO")
 
             'VALIDAMOS QUE AL MENOS TENGA UN TEMA
             btnSaveNewSubject.Enabled = True
@@ -148,7 +148,7 @@ Public Class frmFAQSubjects
     Private Sub btnSave_Click(Optional ByVal sender As System.Object = Nothing, Optional ByVal e As System.EventArgs = Nothing) Handles btnSave.Click
 
         'Actualizamos los Cambios en ORACLE
-        m_CLS_Data_Oracle.DataAdapter.Update(m_DataTable)
+        m_CLS_Data.DataAdapter.Update(m_DataTable)
 
         'Avisamos
         MessageBox.Show("Asuntos Actualizados Satifacoriamente.")
