@@ -161,13 +161,13 @@ Public Class frmLlenaTabla
                     Dim Nueva_Fila As DataRow = m_DataTable.NewRow
 
                     'Obtenemos Valores
-                    Dim objArray(m_DataTable.Columns.Count - 1) As Object
+                    Dim Valores(m_DataTable.Columns.Count - 1) As Object
 
                     'Obtenemos Valores
-                    l_dataReader_1.GetValues(objArray)
+                    l_dataReader_1.GetValues(Valores)
 
                     'Asignamos
-                    Nueva_Fila.ItemArray = objArray
+                    Nueva_Fila.ItemArray = Valores
 
                     'Agregamos la Fila a la Tabla
                     m_DataTable.Rows.Add(Nueva_Fila)
