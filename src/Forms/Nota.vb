@@ -122,18 +122,18 @@ Namespace Forms
         ''' result is relative to the form.
         ''' </summary>
         Private Function GetPosicion(ByVal ctrl As Control) As Drawing.Point
-            Dim d_Return1 As New Point
+            Dim xpos As New Point
 
             Try
                 If ctrl.Parent.Name = ctrl.FindForm().Name Then
-                    d_Return1.X = ctrl.Location.X
-                    d_Return1.Y = ctrl.Location.Y
-                    Return d_Return1
+                    xpos.X = ctrl.Location.X
+                    xpos.Y = ctrl.Location.Y
+                    Return xpos
                 End If
-                d_Return1 = GetPosicion(ctrl.Parent)
-                d_Return1.X += ctrl.Location.X
-                d_Return1.Y += ctrl.Location.Y
-                Return d_Return1
+                xpos = GetPosicion(ctrl.Parent)
+                xpos.X += ctrl.Location.X
+                xpos.Y += ctrl.Location.Y
+                Return xpos
 
             Catch ex As Exception
                 MessageBox.Show(am.gs(1897528174) + ex.Message)
