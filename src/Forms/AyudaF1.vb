@@ -60,7 +60,7 @@ Partial Public Class AyudaF1
 #End Region
 
 #Region "Controllers"
-    Private Sub AyudaF1_Load(ByVal e As System.Object, ByVal g As System.EventArgs) Handles MyBase.Load
+    Private Sub AyudaF1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim myPK(1) As DataColumn
         Dim myPt As Point
         ' The pop-up sits 5 px left of and 83 px above the target control. For a control at screen
@@ -101,7 +101,7 @@ Partial Public Class AyudaF1
         End If
 
     End Sub
-    Private Sub btn_Aceptar_OnClick(ByVal e As System.Object, ByVal g As System.EventArgs) Handles btn_aceptar.Click
+    Private Sub btn_Aceptar_OnClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_aceptar.Click
         Dim objDR As DataRow
         Dim pk(1) As String
         Try
@@ -132,7 +132,7 @@ Partial Public Class AyudaF1
             MessageBox.Show(ex.Message)
         End Try
     End Sub
-    Private Sub btn_cancelar_OnClick(ByVal e As System.Object, ByVal g As System.EventArgs) Handles btn_cancelar.Click
+    Private Sub btn_cancelar_OnClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_cancelar.Click
         Me.Dispose(True)
     End Sub
 
