@@ -141,8 +141,8 @@ Public Class AyudaF4
         ' Assigning tbFiltro.Text above can already have run Filtrar and filled tabla2, so it is
         ' emptied here before the import.
         tabla2.Rows.Clear()
-        For col = 0 To RowsFiltradas.Length - 1
-            tabla2.ImportRow(RowsFiltradas(col))
+        For fila = 0 To RowsFiltradas.Length - 1
+            tabla2.ImportRow(RowsFiltradas(fila))
         Next
 
     End Sub
@@ -215,8 +215,8 @@ Public Class AyudaF4
         ' Text that is no date clears tbFiltro above, which has already run Filtrar again and
         ' filled tabla2.
         tabla2.Rows.Clear()
-        For col = 0 To RowsFiltradas.Length - 1
-            tabla2.ImportRow(RowsFiltradas(col))
+        For fila = 0 To RowsFiltradas.Length - 1
+            tabla2.ImportRow(RowsFiltradas(fila))
         Next
 
     End Sub
