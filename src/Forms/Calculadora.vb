@@ -35,19 +35,19 @@ Public Class Calculadora
     End Sub
 
     ''' <summary>
-    ''' Shows the dialog modally and writes the result back only if OK was pressed and obj's type is
+    ''' Shows the dialog modally and writes the result back only if OK was pressed and destino's type is
     ''' exactly TextBox (a subclass does not match). The new TextBox exists only for that type
     ''' comparison and is disposed at the end. Returns the result if OK was pressed, else 0.
     ''' </summary>
-    Public Function Calcula_(Optional obj As Object = Nothing) As Double
+    Public Function Calcula_(Optional destino As Object = Nothing) As Double
         Dim objTextbox As New TextBox
         Dim R As Double
         Me.ShowDialog()
         If Me.ButonOKPressed Then R = Me.Resultado_
-        If obj IsNot Nothing Then
-            If obj.GetType() Is objTextbox.GetType() Then
+        If destino IsNot Nothing Then
+            If destino.GetType() Is objTextbox.GetType() Then
                 If Me.ButonOKPressed Then
-                    obj.Text = Me.Resultado_.ToString
+                    destino.Text = Me.Resultado_.ToString
                 End If
             End If
         End If
@@ -55,7 +55,7 @@ Public Class Calculadora
         Return R
     End Function
 
-    Private Sub Boton7_Click(sender As System.Object, e As System.EventArgs) Handles Boton9.Click, Boton6.Click, Boton7.Click, Boton8.Click, Boton5.Click, Boton4.Click, Boton2.Click, Boton3.Click, Boton1.Click, Boton0.Click
+    Private Sub BotonDigito_Click(sender As System.Object, e As System.EventArgs) Handles Boton9.Click, Boton6.Click, Boton7.Click, Boton8.Click, Boton5.Click, Boton4.Click, Boton2.Click, Boton3.Click, Boton1.Click, Boton0.Click
         If Me.Calculando Then
             Resultado.Clear()
             Me.Calculando = False
@@ -257,8 +257,7 @@ Public Class Calculadora
     Private Sub BotonCi_Click(sender As System.Object, e As System.EventArgs) Handles BotonCi.Click
         ' Removes the last character only. An empty display stays empty.
         If Len(Resultado.Text) > 0 Then
-            Dim Cadena As String = Resultado.Text.Substring(0, Resultado.Text.Length - 1)
-            Resultado.Text = Cadena
+            Resultado.Text = Resultado.Text.Substring(0, Resultado.Text.Length - 1)
         Else
             Resultado.Text = String.Empty
         End If
@@ -285,7 +284,7 @@ Public Class Calculadora
         Me.Dispose(True)
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAceptar.Click
+    Private Sub ButtonAceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAceptar.Click
         Me.ButonOKPressed = True
         Me.Dispose(True)
     End Sub
@@ -401,7 +400,7 @@ Public Class Calculadora
 
     ''' <summary>
     ''' KeyPreview is on, so operator keys are seen here before Resultado. Handled stops them
-    ''' reaching the text box. Other keys fall through to Boton_KeyPress.
+    ''' reaching the text box. Other keys fall through to Resultado_KeyPress.
     ''' </summary>
     Private Sub Calculadora_KeyPress(sender As System.Object, e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         Select Case e.KeyChar
@@ -431,7 +430,7 @@ Public Class Calculadora
     ''' Accepts digits, control keys such as backspace, and a single decimal separator. Any key,
     ''' including backspace, first clears a shown result while Calculando is set.
     ''' </summary>
-    Private Sub Boton_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Resultado.KeyPress
+    Private Sub Resultado_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Resultado.KeyPress
         If Me.Calculando Then
             Resultado.Clear()
             Me.Calculando = False
