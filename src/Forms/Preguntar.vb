@@ -62,7 +62,7 @@ Partial Public Class Preguntar
     ''' caller must set Fila and Columnas first, and AllowAnswerEdit chooses between a read-only
     ''' view and answer editing.
     ''' </summary>
-    Private Sub Preguntar2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Preguntar_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         lblAliasDescripcion.Text = String.Empty
         lblNombreCapturo.Text = String.Empty
@@ -222,7 +222,7 @@ Partial Public Class Preguntar
 
     End Sub
 
-    Private Sub Preguntar2_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) _
+    Private Sub Preguntar_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) _
         Handles MyBase.KeyDown
 
         If e.KeyCode = Keys.Enter Then
@@ -348,7 +348,7 @@ Partial Public Class Preguntar
 
             Dim ultimaColumna As Integer = Columnas.Count - 1
             Dim i As Integer
-            Dim Cadena As String
+            Dim nombreTipo As String
 
             ' Null columns in the caller's row are replaced in place. Without this, Fila.Item
             ' would return DBNull to the Text assignments below. These writes change the row the
@@ -357,9 +357,9 @@ Partial Public Class Preguntar
 
                 If Fila.IsNull(i) Then
 
-                    Cadena = Columnas(i).DataType.ToString
+                    nombreTipo = Columnas(i).DataType.ToString
 
-                    Select Case Cadena
+                    Select Case nombreTipo
 
                         Case "System.Boolean"
                             Fila(i) = False
@@ -548,7 +548,7 @@ Partial Public Class Preguntar
 
     Private Sub RegistrarComentario()
 
-        Dim Cadena As String
+        Dim nombreTipo As String
         Dim i As Integer
 
         Dim hora As String = String.Empty, minuto As String = String.Empty, segundo As String = String.Empty
@@ -588,9 +588,9 @@ Partial Public Class Preguntar
 
                 If Not dsComentarios.Tables(0).Columns(i).AutoIncrement Then
 
-                    Cadena = dsComentarios.Tables(0).Columns(i).DataType.ToString
+                    nombreTipo = dsComentarios.Tables(0).Columns(i).DataType.ToString
 
-                    Select Case Cadena
+                    Select Case nombreTipo
                         Case "System.Boolean"
                             Fila(i) = False
 
