@@ -123,26 +123,26 @@ Public Class Preguntas
             If Me.tipoConsulta = 0 Then
                 ConsultarTodas()
             Else
-                btnTodas_Click_1()
+                ConsultarSinFiltro()
             End If
         Else 'De lo contrario...
             MsgBox("No hay filas para analizar.") ' Mensaje de error
         End If
     End Sub
     Private Sub btnTodas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTodas.Click
-        Dim p As New Forms.Preguntar
+        Dim pregunta As New Forms.Preguntar
         Me.OcultarConsultas()
-        p.Editar = True
-        p.userInitials = userInitials
-        p.userName = userName
-        p.userLevel = userLevel
-        p.ShowDialog()
+        pregunta.Editar = True
+        pregunta.userInitials = userInitials
+        pregunta.userName = userName
+        pregunta.userLevel = userLevel
+        pregunta.ShowDialog()
     End Sub
     Private Sub btnEditar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditar.Click
         ' A value of 1 tells the double-click handler to reload this unfiltered list after a
         ' question is closed.
         Me.tipoConsulta = 1
-        Me.btnTodas_Click_1()
+        Me.ConsultarSinFiltro()
     End Sub
     Private Sub Botones_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditar.GotFocus, btnContestar.GotFocus
         Me.OcultarConsultas()
@@ -168,24 +168,24 @@ Public Class Preguntas
         Me.Dispose()
     End Sub
     Private Sub ConsultarTodas()
-        Dim s As String
-        s = "SELECT Preguntas.IdPreg, Preguntas.Titulo, Preguntas.Mensaje, " & _
+        Dim sql As String
+        sql = "SELECT Preguntas.IdPreg, Preguntas.Titulo, Preguntas.Mensaje, " & _
         "Preguntas.Fecha, Clientes.Nombre As Nombre FROM Preguntas INNER JOIN Clientes ON Preguntas.Cve_Cte = Clientes.Cve_Cte "
         ' Only users whose level is "Service_Engineer" see every question. All other users see
         ' only the questions filed under their own initials.
         If Me.userLevel <> "Service_Engineer" Then
             ' Single quotes are doubled so the initials cannot end the SQL text literal.
-            s = s & "WHERE Preguntas.Iniciales = '" & Replace(userInitials, "'", "''") & "' "
+            sql = sql & "WHERE Preguntas.Iniciales = '" & Replace(userInitials, "'", "''") & "' "
         End If
-        s = s & "ORDER BY Preguntas.Fecha + Preguntas.Hora"
-        Me.LlenarGrid(s, New String() {"ID", "Título", "Pregunta", "Fecha", "Cliente"})
+        sql = sql & "ORDER BY Preguntas.Fecha + Preguntas.Hora"
+        Me.LlenarGrid(sql, New String() {"ID", "Título", "Pregunta", "Fecha", "Cliente"})
         Me.Width = 590
         Me.Height = 428
         Me.grpConsultas.Text = "Lista todas las Preguntas"
         Me.grpConsultas.Visible = True
         Me.grpConsultas.Focus()
     End Sub
-    Private Sub btnTodas_Click_1()
+    Private Sub ConsultarSinFiltro()
         ' No client join and no initials filter are applied, so every user sees all questions
         ' here.
         Me.LlenarGrid("SELECT IdPreg, Titulo, Mensaje, Fecha FROM preguntas ORDER BY Fecha + Hora", New String() {"ID", "Título", "Pregunta", "Fecha"})
