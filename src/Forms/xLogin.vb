@@ -104,10 +104,10 @@ Public Class xLogin
     End Sub
 
     Private Sub TextEdit3_KeyDown(sender As Object, e As KeyEventArgs) Handles TextEdit3.KeyDown
-        Dim p As New Classes.CLS_USUARIO
-        p.Nivel = 1
+        Dim usrAyuda As New Classes.CLS_USUARIO
+        usrAyuda.Nivel = 1
         If (e.KeyCode = Keys.F1) Then
-            Funciones.ayudaF1_(TextEdit3, p)
+            Funciones.ayudaF1_(TextEdit3, usrAyuda)
         End If
     End Sub
 
@@ -115,7 +115,7 @@ Public Class xLogin
     ''' Enter acts as Tab: user field, then password, then Aceptar. So Enter in the password field
     ''' moves focus to the button without submitting.
     ''' </summary>
-    Private Sub TextEdit3_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextEdit3.KeyPress, TextEdit1.KeyPress
+    Private Sub TextEdit_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextEdit3.KeyPress, TextEdit1.KeyPress
         If (e.KeyChar = ControlChars.Cr) Then
             ProcessTabKey(True)
         End If
