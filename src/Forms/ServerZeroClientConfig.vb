@@ -85,7 +85,7 @@ Public Class ServerZeroClientConfig
 
             ' The spin edit sets no range and its mask allows up to 99999, so the limit is
             ' enforced here; port 0 is accepted.
-            If Me.SpinEdit1.Value < 0 OrElse Me.SpinEdit1.Value > 65535 Then
+            If Me.SpinEdit1.Value < Net.IPEndPoint.MinPort OrElse Me.SpinEdit1.Value > Net.IPEndPoint.MaxPort Then
                 Me.SpinEdit1.Focus()
                 Throw New Exception("Port value must be between 0 and 65535.")
             End If
