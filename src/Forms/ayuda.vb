@@ -417,9 +417,7 @@ Public Class ayuda
     End Sub
 
     Private Sub grdAyuda_GridEnterPressed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles grdAyuda.GridEnterPressed_
-        Dim fila As DataRow
-        fila = Me.grdAyuda.RowSelected
-        Me.m_SelectedRow = fila
+        Me.m_SelectedRow = Me.grdAyuda.RowSelected
         ' Closes the form with SelectedRow set to the row the grid reports.
         MyBase.Dispose()
     End Sub
