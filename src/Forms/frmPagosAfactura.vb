@@ -111,7 +111,7 @@ Public Class frmPagosAfactura
             ' table.
             Call Me.GrdColumnFormat()
 
-            Me.lblTitleSABI.Text = "Búsqueda con Referencia igual a: [" + Me.Referencia.ToString.Trim + "] y Fecha del Corte Igual a: [" + Me.FhaCorte.ToShortDateString
+            Me.lblTitleSABI.Text = "Búsqueda con Referencia igual a: [" + Me.Referencia.Trim + "] y Fecha del Corte Igual a: [" + Me.FhaCorte.ToShortDateString
             ' Saldo must hold a decimal string. The default empty string makes Convert.ToDecimal
             ' throw, and the catch then skips the empty-window check below. For example, "1234.5"
             ' shows as 1,234.50.
