@@ -3,7 +3,7 @@ Public Class ayudaMultiplex
     ''' <summary>
     ''' Counts the columns added in procesarColumnas.
     ''' </summary>
-    Private swColumnasCreadas As Integer
+    Private nColumnasCreadas As Integer
     Private _CAPTION As String
     Private _SELECTEDCHECK As String
     Private _SELECTEDROW As DataRow
@@ -22,7 +22,7 @@ Public Class ayudaMultiplex
 
     Public Sub New()
         MyBase.New()
-        Me.swColumnasCreadas = 0
+        Me.nColumnasCreadas = 0
         Me._CAPTION = String.Empty
         Me._SELECTEDCHECK = String.Empty
 
@@ -220,20 +220,20 @@ Public Class ayudaMultiplex
             ' The first column is always added, even when Campo1 is empty. The later columns
             ' appear only when their Campo is set.
             lvDatos.Columns.Add(Me._TITULO1, Me.AjustarAnchoColumna(Me._CAMPO1, Me._TITULO1), HorizontalAlignment.Left)
-            Me.swColumnasCreadas += 1
+            Me.nColumnasCreadas += 1
             If Me._CAMPO2 <> String.Empty Then
                 lvDatos.Columns.Add(Me._TITULO2, Me.AjustarAnchoColumna(Me._CAMPO2, Me._TITULO2), HorizontalAlignment.Left)
-                Me.swColumnasCreadas += 1
+                Me.nColumnasCreadas += 1
             End If
 
             If Me._CAMPO3 <> String.Empty Then
                 lvDatos.Columns.Add(Me._TITULO3, Me.AjustarAnchoColumna(Me._CAMPO3, Me._TITULO3), HorizontalAlignment.Left)
-                Me.swColumnasCreadas += 1
+                Me.nColumnasCreadas += 1
             End If
 
             If Me._CAMPO4 <> String.Empty Then
                 lvDatos.Columns.Add(Me._TITULO4, Me.AjustarAnchoColumna(Me._CAMPO4, Me._TITULO4), HorizontalAlignment.Left)
-                Me.swColumnasCreadas += 1
+                Me.nColumnasCreadas += 1
             End If
         Catch ex As Exception
             MessageBox.Show("procesarColumnas." & ex.TargetSite.Name & ": " & ex.Message, "EVRERA", MessageBoxButtons.OK, MessageBoxIcon.Error)
