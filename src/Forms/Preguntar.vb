@@ -28,7 +28,7 @@ Partial Public Class Preguntar
     Public userInitials As String
     Public userName As String
     Public userLevel As String
-    Private userAllow As Boolean = True
+    Private primeraVez As Boolean = True
     Private Usuario_Asignado As String
     Private Inciales_Asignado As String
 #End Region
@@ -740,9 +740,9 @@ Partial Public Class Preguntar
 
         ' This runs only on the first activation. A Focus call made during Load has no effect
         ' because the form is not yet shown.
-        If userAllow Then
+        If primeraVez Then
 
-            userAllow = False
+            primeraVez = False
 
             If AllowAnswerEdit Then
                 Me.txtEmail.Focus()
