@@ -41,18 +41,18 @@ Public Class NotesTests
             Assert.Equal("Comentario 42", sheet.Document.DocumentName)
             Assert.Single(headerOnly)
 
-            sheet.__nd680806c68064f0cf3114fd4.Text = "Bancos"
-            sheet.__n5dc4cc12414593e56d065ea8.Text = "Conciliación"
-            sheet.__n32c15798ce1e298db78f217a.Text = "El saldo no cuadra con el estado de cuenta."
-            sheet.__n09c1ba95dfb626ac83c6a6bb.Text = "Ana Bravo"
-            sheet.__nbc4cf073f80e64f9b22dfb2c.Text = "ana@example.com"
-            sheet.__ndf7d91d61ef61fb575f2d6c8.Text = "Se corrigió la fecha del depósito."
+            sheet.lblTema.Text = "Bancos"
+            sheet.lblAsunto.Text = "Conciliación"
+            sheet.lblComentario.Text = "El saldo no cuadra con el estado de cuenta."
+            sheet.lblReporta.Text = "Ana Bravo"
+            sheet.lblCorreo.Text = "ana@example.com"
+            sheet.lblRespuesta.Text = "Se corrigió la fecha del depósito."
             Dim filled = Pages(sheet)
             Assert.Single(filled)
             Assert.True(InkedPixels(filled(0)) > InkedPixels(headerOnly(0)))
 
             ' A long answer goes on to further pages, and printing again starts from the top.
-            sheet.__ndf7d91d61ef61fb575f2d6c8.Text = String.Join(" ", Enumerable.Repeat("Respuesta larga del área de soporte.", 400))
+            sheet.lblRespuesta.Text = String.Join(" ", Enumerable.Repeat("Respuesta larga del área de soporte.", 400))
             Dim longOne = Pages(sheet)
             Assert.True(longOne.Count > 1)
             Assert.Equal(longOne.Count, Pages(sheet).Count)
@@ -100,7 +100,7 @@ Public Class NotesTests
                 AddHandler closer.Tick, Sub()
                                             For Each sheet In Application.OpenForms.OfType(Of Forms.Comment)().ToList()
                                                 printed = sheet
-                                                asunto = sheet.__n5dc4cc12414593e56d065ea8.Text
+                                                asunto = sheet.lblAsunto.Text
                                                 sheet.Close()
                                             Next
                                         End Sub

@@ -10,12 +10,12 @@ Namespace Forms
 Public Class Comment
     Inherits System.Windows.Forms.PrintPreviewDialog
 
-    Public __nd680806c68064f0cf3114fd4 As New Label
-    Public __n5dc4cc12414593e56d065ea8 As New Label
-    Public __n32c15798ce1e298db78f217a As New Label
-    Public __n09c1ba95dfb626ac83c6a6bb As New Label
-    Public __nbc4cf073f80e64f9b22dfb2c As New Label
-    Public __ndf7d91d61ef61fb575f2d6c8 As New Label
+    Public lblTema As New Label
+    Public lblAsunto As New Label
+    Public lblComentario As New Label
+    Public lblReporta As New Label
+    Public lblCorreo As New Label
+    Public lblRespuesta As New Label
     Public qFolio As Integer
     Public userInitials As String
 
@@ -37,12 +37,12 @@ Public Class Comment
     Private Sub m_Hoja_BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles m_Hoja.BeginPrint
         m_Hoja.DocumentName = "Comentario " & qFolio.ToString()
         m_Bloques = New List(Of KeyValuePair(Of String, String)) From {
-            New KeyValuePair(Of String, String)("Tema", __nd680806c68064f0cf3114fd4.Text),
-            New KeyValuePair(Of String, String)("Asunto", __n5dc4cc12414593e56d065ea8.Text),
-            New KeyValuePair(Of String, String)("Comentario", __n32c15798ce1e298db78f217a.Text),
-            New KeyValuePair(Of String, String)("Reporta", __n09c1ba95dfb626ac83c6a6bb.Text),
-            New KeyValuePair(Of String, String)("Correo electrónico", __nbc4cf073f80e64f9b22dfb2c.Text),
-            New KeyValuePair(Of String, String)("Respuesta", __ndf7d91d61ef61fb575f2d6c8.Text)}
+            New KeyValuePair(Of String, String)("Tema", lblTema.Text),
+            New KeyValuePair(Of String, String)("Asunto", lblAsunto.Text),
+            New KeyValuePair(Of String, String)("Comentario", lblComentario.Text),
+            New KeyValuePair(Of String, String)("Reporta", lblReporta.Text),
+            New KeyValuePair(Of String, String)("Correo electrónico", lblCorreo.Text),
+            New KeyValuePair(Of String, String)("Respuesta", lblRespuesta.Text)}
         m_Bloque = 0
         m_Resto = Nothing
     End Sub

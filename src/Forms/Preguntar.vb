@@ -833,12 +833,12 @@ Partial Public Class Preguntar
 
     Private Sub btnImprimir_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnImprimir.Click
         Dim ventana As New Comment
-        ventana.__nd680806c68064f0cf3114fd4.Text = Me.lblAliasDescripcion.Text.Trim
-        ventana.__n5dc4cc12414593e56d065ea8.Text = Me.txtAsunto.Text.Trim
-        ventana.__n32c15798ce1e298db78f217a.Text = Me.txtComentario.Text.Trim
-        ventana.__n09c1ba95dfb626ac83c6a6bb.Text = Me.lblNombreReporta.Text.Trim
-        ventana.__nbc4cf073f80e64f9b22dfb2c.Text = Me.txtEmail.Text.Trim
-        ventana.__ndf7d91d61ef61fb575f2d6c8.Text = Me.txtRespuesta.Text.Trim
+        ventana.lblTema.Text = Me.lblAliasDescripcion.Text.Trim
+        ventana.lblAsunto.Text = Me.txtAsunto.Text.Trim
+        ventana.lblComentario.Text = Me.txtComentario.Text.Trim
+        ventana.lblReporta.Text = Me.lblNombreReporta.Text.Trim
+        ventana.lblCorreo.Text = Me.txtEmail.Text.Trim
+        ventana.lblRespuesta.Text = Me.txtRespuesta.Text.Trim
         ' A new entry has no folio yet, so its sheet prints folio 0.
         ventana.qFolio = CInt(Val(Me.txtFolio.Text))
         ventana.userInitials = Me.userInitials
