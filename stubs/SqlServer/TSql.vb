@@ -293,13 +293,12 @@ Friend Module TSql
     End Function
 
     ''' <summary>
-    ''' Rewrites one statement's tokens into SQLite's dialect. rowCount, tranCount and identity
-    ''' answer @@ROWCOUNT, @@TRANCOUNT and @@IDENTITY.
+    ''' Rewrites one statement's tokens into SQLite's dialect. rowCount and tranCount answer
+    ''' @@ROWCOUNT and @@TRANCOUNT; @@IDENTITY becomes last_insert_rowid().
     ''' </summary>
     Public Function Translate(src As List(Of Tok), rowCount As Long, tranCount As Integer) As List(Of Tok)
         Dim t As New List(Of Tok)(src)
         SelectAliases(t)
-        Dim limits As New List(Of KeyValuePair(Of Integer, String)) ' (insert position marker, "LIMIT n")
         Dim i = 0
         Dim isCreateTable = t.Count > 1 AndAlso t(0).IsWord("CREATE") AndAlso t(1).IsWord("TABLE")
         While i < t.Count
